@@ -531,4 +531,63 @@ Module Functions
 
     End Function
 
+    ''' <summary>
+    ''' The file extension of a device file type, "" for a type the device does not store.
+    ''' </summary>
+    Public Function GetFileExt(ByVal FileType As Short) As String
+
+        Select Case FileType
+            Case eFileType.eFT_SP : GetFileExt = "sp"
+            Case eFileType.eFT_RP : GetFileExt = "rp"
+            Case eFileType.eFT_VES : GetFileExt = "ves"
+            Case eFileType.eFT_MC2D : GetFileExt = "2dm"
+            Case eFileType.eFT_MC3D : GetFileExt = "3dm"
+            Case eFileType.eFT_BH : GetFileExt = "bhs"
+            Case eFileType.eFT_BS : GetFileExt = "bss"
+            Case eFileType.eFT_UD : GetFileExt = "uds"
+            Case eFileType.eFT_VSS : GetFileExt = "vss"
+            Case eFileType.eFT_MCS : GetFileExt = "mcs"
+            Case eFileType.eFT_M3S : GetFileExt = "m3s"
+            Case Else : GetFileExt = ""
+        End Select
+
+    End Function
+
+    ''' <summary>
+    ''' The cFileHeaderLength bytes that describe a device file: the name without extension,
+    ''' 0-padded, in bytes 0-100, the type in 101-102 and the size in 103-106, little-endian.
+    ''' </summary>
+    Public Function MakeFileHeader(ByVal Name As String, ByVal FileType As Short, ByVal Size As Integer) As Byte()
+
+        Dim Header(cFileHeaderLength - 1) As Byte
+        Dim i As Short
+
+        For i = 0 To Math.Min(Len(Name), 101) - 1
+            Header(i) = Asc(Name.Chars(i))
+        Next i
+        BitConverter.GetBytes(FileType).CopyTo(Header, 101)
+        BitConverter.GetBytes(Size).CopyTo(Header, 103)
+
+        MakeFileHeader = Header
+
+    End Function
+
+    ''' <summary>
+    ''' Asks the device for the header of file FileNo (0-based). False when there is no such file or
+    ''' no reply.
+    ''' </summary>
+    Public Function GetFileHeader(ByVal FileNo As Short, ByRef Header() As Byte, ByVal m_CommPort As Rs232) As Boolean
+
+        Dim DataBuff(2) As Byte
+
+        DataBuff(0) = cmdGetFileName
+        BitConverter.GetBytes(FileNo).CopyTo(DataBuff, 1)
+        TransmitData(DataBuff, m_CommPort)
+
+        If ReceiveData(Header, m_CommPort) Then
+            GetFileHeader = (UBound(Header) = cFileHeaderLength - 1)
+        End If
+
+    End Function
+
 End Module

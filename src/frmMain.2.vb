@@ -21,6 +21,7 @@ Partial Friend Class frmMain
         Dim tmp As System.Collections.ArrayList
         Dim tmp1() As String
         InitializeComponent()
+        stbStatus1 = StatusBar1
 
         INIFile = New clsINIFile
         ' Settings live next to the executable, in a file named after the assembly with an ".xml"
@@ -56,6 +57,10 @@ Partial Friend Class frmMain
         Call UpdateFolderList()
         Call UpdateFileList()
 
+    End Sub
+
+    Private Sub TreFolder2_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreFolder2.AfterSelect
+        Call UpdateFileList()
     End Sub
 
     Private Sub lstFiles2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstFiles2.SelectedIndexChanged
@@ -405,6 +410,34 @@ ErrHandler:
         mnuFolderRename_Click(sender, e)
     End Sub
 #End Region
+#Region "Handles mnuExit"
+    Public Sub mnuExit_Click(sender As Object, e As System.EventArgs) Handles mnuExit.Click
+        Call btnExit_Click(btnExit, New System.EventArgs())
+    End Sub
+    Public Sub mnuExit_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Popup
+        mnuExit_Click(sender, e)
+    End Sub
+#End Region
+#Region "Handles mnuComPort"
+    Public Sub mnuCOM_Click(sender As Object, e As System.EventArgs) Handles _mnuCOM_0.Click, _mnuCOM_1.Click, _mnuCOM_2.Click, _mnuCOM_3.Click, _mnuCOM_4.Click, _mnuCOM_5.Click, _mnuCOM_6.Click, _mnuCOM_7.Click, _mnuCOM_8.Click, _mnuCOM_9.Click
+        Dim que As Short
+        Dim tmp1() As String
+        ' Only the clicked item is checked. Its index is the port, 0 for Auto, and replaces the
+        ' stored one.
+        For que = 0 To 9
+            mnuComPort.MenuItems(que).Checked = (mnuComPort.MenuItems(que) Is sender)
+        Next que
+        For Each tmp1 In INIFile.GetKeys("SETTING")
+            If tmp1(0) = "Communication_port" Then
+                INIFile.DeleteKey("SETTING", tmp1(0), tmp1(1))
+            End If
+        Next
+        INIFile.WriteKey("SETTING", "Communication_port", CStr(CType(sender, MenuItem).Index))
+    End Sub
+    Public Sub mnuCOM_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _mnuCOM_0.Popup, _mnuCOM_1.Popup, _mnuCOM_2.Popup, _mnuCOM_3.Popup, _mnuCOM_4.Popup, _mnuCOM_5.Popup, _mnuCOM_6.Popup, _mnuCOM_7.Popup, _mnuCOM_8.Popup, _mnuCOM_9.Popup
+        mnuCOM_Click(sender, e)
+    End Sub
+#End Region
 #Region "Handles mnuHelp"
     Public Sub mnuHelp_Click(sender As Object, e As System.EventArgs) Handles mnuHelp.Click
         ShellExecute(Me.Handle.ToInt32, "open", VB6.GetPath() & "\Manual_en.pdf", vbNullString, VB6.GetPath(), 0)
@@ -412,6 +445,127 @@ ErrHandler:
     End Sub
     Public Sub mnuHelp_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp.Popup
         mnuHelp_Click(sender, e)
+    End Sub
+#End Region
+#Region "Handles mnuMethod"
+    Public Sub mnuMSetDownload_Click(sender As Object, e As System.EventArgs) Handles mnuMSetDownload.Click
+        'Install checked sets of the Methods folder in ARES, uninstall unchecked ones
+        Dim tmp As System.Collections.ArrayList
+        Dim tmp1() As String
+        Dim Port As Short
+        Dim DataBuff() As Byte
+        Dim Header() As Byte
+        Dim SetData() As Byte
+        Dim DeviceNo As New System.Collections.ArrayList
+        Dim i, j, n As Integer
+        Dim nam As String
+        Dim fF As Scripting.File
+        Dim frmSets As New System.Windows.Forms.Form
+        Dim lstSets As New System.Windows.Forms.CheckedListBox
+        Dim btnOK As New System.Windows.Forms.Button
+
+        ' Set Communication_port from INI file
+        tmp = INIFile.GetKeys("SETTING")
+        For Each tmp1 In tmp
+            If tmp1(0) = "Communication_port" Then Port = CShort(tmp1(1))
+        Next tmp1
+        If Not Connect(Port, m_CommPort) Then
+            MsgBox("Device not connected!", MsgBoxStyle.Critical)
+            Exit Sub
+        End If
+
+        ' Sets in ARES are listed checked, with their number in its memory
+        n = 0
+        Do While GetFileHeader(n, Header, m_CommPort)
+            j = GetInteger(Header, 101)
+            If j = eFileType.eFT_VSS Or j = eFileType.eFT_MCS Or j = eFileType.eFT_M3S Then
+                lstSets.Items.Add(GetString(Header, 0, 101) & "." & GetFileExt(j), True)
+                DeviceNo.Add(n)
+            End If
+            n = n + 1
+        Loop
+        ' Sets of the Methods folder that are not in ARES follow unchecked
+        FSys = New Scripting.FileSystemObject
+        For Each fF In FSys.GetFolder(VB6.GetPath & "\Methods").Files
+            j = InStrRev(fF.Name, ".")
+            If InStr("|vss|mcs|m3s|", "|" & LCase(Mid(fF.Name, j + 1)) & "|") > 0 And Not lstSets.Items.Contains(fF.Name) Then lstSets.Items.Add(fF.Name, False)
+        Next
+
+        lstSets.Dock = DockStyle.Fill
+        lstSets.CheckOnClick = True
+        btnOK.Text = "OK"
+        btnOK.Dock = DockStyle.Bottom
+        btnOK.DialogResult = Windows.Forms.DialogResult.OK
+        frmSets.Text = "Install / Uninstall set"
+        frmSets.Controls.Add(lstSets)
+        frmSets.Controls.Add(btnOK)
+        frmSets.AcceptButton = btnOK
+        If frmSets.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            ' Uninstall from the highest number down, so the numbers still to come stay valid
+            For i = DeviceNo.Count - 1 To 0 Step -1
+                If Not lstSets.GetItemChecked(i) Then
+                    ReDim DataBuff(2)
+                    DataBuff(0) = cmdFileDelete
+                    BitConverter.GetBytes(CShort(DeviceNo(i))).CopyTo(DataBuff, 1)
+                    TransmitData(DataBuff, m_CommPort)
+                    If Not ReceiveData(DataBuff, m_CommPort) OrElse DataBuff(0) <> cOK Then GoTo CommError
+                End If
+            Next i
+            ' Install the newly checked sets: file header, then the data in blocks of 255 bytes
+            For i = DeviceNo.Count To lstSets.Items.Count - 1
+                If lstSets.GetItemChecked(i) Then
+                    nam = lstSets.Items(i)
+                    SetData = System.IO.File.ReadAllBytes(VB6.GetPath & "\Methods\" & nam)
+                    j = InStrRev(nam, ".")
+                    For n = eFileType.eFT_VSS To eFileType.eFT_M3S
+                        If GetFileExt(n) = LCase(Mid(nam, j + 1)) Then Header = MakeFileHeader(Microsoft.VisualBasic.Left(nam, j - 1), n, SetData.Length)
+                    Next n
+                    ReDim DataBuff(cFileHeaderLength)
+                    DataBuff(0) = cmdFileNew
+                    Header.CopyTo(DataBuff, 1)
+                    TransmitData(DataBuff, m_CommPort)
+                    If Not ReceiveData(DataBuff, m_CommPort) OrElse DataBuff(0) <> cOK Then GoTo CommError
+                    For j = 0 To SetData.Length - 1 Step 255
+                        ReDim DataBuff(Math.Min(255, SetData.Length - j))
+                        DataBuff(0) = cmdFileWrite
+                        Array.Copy(SetData, j, DataBuff, 1, UBound(DataBuff))
+                        TransmitData(DataBuff, m_CommPort)
+                        If Not ReceiveData(DataBuff, m_CommPort) OrElse DataBuff(0) <> cOK Then GoTo CommError
+                    Next j
+                End If
+            Next i
+        End If
+        Disconnect(m_CommPort)
+        Exit Sub
+CommError:
+        MsgBox("Communication error", MsgBoxStyle.Critical)
+        Disconnect(m_CommPort)
+    End Sub
+    Public Sub mnuMSetDownload_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMSetDownload.Popup
+        mnuMSetDownload_Click(sender, e)
+    End Sub
+    Public Sub mnuNewVESSet_Click(sender As Object, e As System.EventArgs) Handles mnuNewVESSet.Click
+        Call NewSet("vss")
+    End Sub
+    Public Sub mnuNewVESSet_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNewVESSet.Popup
+        mnuNewVESSet_Click(sender, e)
+    End Sub
+    Public Sub mnuNewMCSet_Click(sender As Object, e As System.EventArgs) Handles mnuNewMCSet.Click
+        Call NewSet("mcs")
+    End Sub
+    Public Sub mnuNewMCSet_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNewMCSet.Popup
+        mnuNewMCSet_Click(sender, e)
+    End Sub
+    Public Sub mnuOpenMSet_Click(sender As Object, e As System.EventArgs) Handles mnuOpenMSet.Click
+        'Choose a set of the Methods folder and open it in the editing program
+        Dim f As New OpenFileDialog
+        f.Filter = "Method sets (*.vss;*.mcs;*.m3s)|*.vss;*.mcs;*.m3s"
+        f.Title = "Select set for edit..."
+        f.InitialDirectory = VB6.GetPath & "\Methods"
+        If f.ShowDialog() = Windows.Forms.DialogResult.OK Then Call EditSet(f.FileName)
+    End Sub
+    Public Sub mnuOpenMSet_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOpenMSet.Popup
+        mnuOpenMSet_Click(sender, e)
     End Sub
 #End Region
 #Region "Handles mnuSubFolder"
@@ -455,6 +609,18 @@ ErrHandler:
         Call UpdateFileList()
 
     End Sub
+    Private Sub btnDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnDelete.Click
+        Dim k As Short
+
+        ' Delete selected survey files
+        If MsgBox("Delete selected files?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            For k = 0 To lstFiles2.Items.Count - 1
+                If lstFiles2.Items(k).Selected Then Kill(lstFiles2.Items(k).Tag)
+            Next
+            StatusBar1.Panels(0).Text = "Selected files are deleted."
+            Call UpdateFileList()
+        End If
+    End Sub
 
     Public Sub mnuSetEditProg_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetEditProg.Popup
         mnuSetEditProg_Click(sender, e)
@@ -462,7 +628,7 @@ ErrHandler:
     Public Sub mnuSetEditProg_Click(sender As Object, e As System.EventArgs) Handles mnuSetEditProg.Click
         'Purpose: Ask user for name and direktory of progamm for reading and editing
         Dim tmp1() As String
-        Dim tmp2() As String
+        Dim tmp2 As System.Collections.ArrayList
         Dim tmp3 As System.Collections.ArrayList
         Dim m_response As System.Windows.Forms.DialogResult = Windows.Forms.DialogResult.OK
         Dim m_Filename As String

@@ -177,7 +177,7 @@ Close_File:
 		Exit Function
 	End Function
 	
-	Private Sub btnRes2DInv_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnRes2DInv.Click
+	Private Sub btnRes2DInv_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnRes2DInv.Click, btnRes3DInv.Click
 		Dim NoOfItemSelected, file_no As Short
 		Dim FilesName() As String
 		Dim FType, MFFile As String
@@ -219,6 +219,7 @@ Close_File:
 			Case "2DM" : Call ExportToRes2DInv(FilesName)
 			Case "BHS" : Call ExportBHToRes2DInv(FilesName)
 			Case "BSS" : Call ExportBSToRes2DInv(FilesName)
+			Case "3DM" : Call ExportToRes3DInv(FilesName)
 			Case Else : MsgBox("Export for this survey type is not supported!", MsgBoxStyle.Exclamation)
 		End Select
 		StatusBar1.Panels(0).Text = ""

@@ -584,5 +584,41 @@ ErrorHandler:
         End Select
 
     End Function
+
+    ''' <summary>
+    ''' The display name of an array code, as upper-cased and trimmed for GetRes2DInvMethodID. An
+    ''' unlisted code is returned as it is.
+    ''' </summary>
+    Private Function GetMethodName(ByRef MethodID As String) As String
+
+        Select Case MethodID
+            Case "WA"
+                GetMethodName = "Wenner Alpha"
+            Case "WB"
+                GetMethodName = "Wenner Beta"
+            Case "WG"
+                GetMethodName = "Wenner Gamma"
+            Case "WS"
+                GetMethodName = "Wenner-Schlumberger"
+            Case "DD"
+                GetMethodName = "Dipole-Dipole"
+            Case "EDD"
+                GetMethodName = "Equatorial Dipole-Dipole"
+            Case "PD"
+                GetMethodName = "Pole-Dipole"
+            Case "RPD"
+                GetMethodName = "Reverse Pole-Dipole"
+            Case "PP"
+                GetMethodName = "Pole-Pole"
+            Case "GEN"
+                GetMethodName = "General array"
+            Case "MSG"
+                GetMethodName = "Multiple gradient"
+            Case Else
+                GetMethodName = MethodID
+
+        End Select
+
+    End Function
 #End Region
 End Class

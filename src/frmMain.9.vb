@@ -270,11 +270,18 @@ Expected_Error:
     End Sub
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+        Call NewSet("m3s")
+    End Sub
+
+    ''' <summary>
+    ''' Asks for a name, records Methods\name.Ext as the last set and opens it in the editing program.
+    ''' </summary>
+    Private Sub NewSet(ByVal Ext As String)
         ' Purpose: New method
         Dim pFile As String
         Dim tmp As String = InputBox("Method name:", "Create new method")
         If tmp = "" Then Exit Sub
-        pFile = VB6.GetPath & "\Methods\" & tmp & ".m3s"
+        pFile = VB6.GetPath & "\Methods\" & tmp & "." & Ext
         ' delete LAST section
         Dim IDs As ArrayList = INIFile.GetKeys("LAST")
         For Each i() As String In IDs
@@ -284,8 +291,15 @@ Expected_Error:
         Next
         ' create new
         INIFile.WriteKey("LAST", "MTH_File", pFile)
+        Call EditSet(pFile)
+    End Sub
+
+    ''' <summary>
+    ''' Opens a set file in the stored editing program, asking for one when it does not exist.
+    ''' </summary>
+    Private Sub EditSet(ByVal pFile As String)
         Dim FSO As New Scripting.FileSystemObject
-        IDs = INIFile.GetKeys("SETTING")
+        Dim IDs As ArrayList = INIFile.GetKeys("SETTING")
         Dim sEditor As String
         For Each j() As String In IDs
             ' If several Edit keys exist, the last one is used.
@@ -302,7 +316,7 @@ Expected_Error:
             ' method file is not opened.
             mnuSetEditProg_Click(mnuSetEditProg, New System.EventArgs)
         Else
-            Shell(sEditor & " """ & pFile & "", AppWinStyle.MaximizedFocus)
+            Shell(sEditor & " """ & pFile & """", AppWinStyle.MaximizedFocus)
         End If
     End Sub
 
