@@ -22,14 +22,21 @@ Public Class Rs232
     Private m_Client As System.Net.Sockets.TcpClient
     Private m_InputStream() As Byte = {}
 
-    Public Sub Open(ByVal Port As Integer, ByVal BaudRate As Integer, ByVal DataBit As Integer, ByVal Parity As DataParity, ByVal StopBit As DataStopBit, ByVal BufferSize As Integer)
+    ''' <summary>
+    ''' The TCP port that stands for COM port Port.
+    ''' </summary>
+    Public Shared Function TcpPort(ByVal Port As Integer) As Integer
         Dim BasePort As String = Environment.GetEnvironmentVariable("ARES_DEVICE_PORT")
         If String.IsNullOrEmpty(BasePort) Then BasePort = "47000"
+        Return CInt(BasePort) + Port
+    End Function
+
+    Public Sub Open(ByVal Port As Integer, ByVal BaudRate As Integer, ByVal DataBit As Integer, ByVal Parity As DataParity, ByVal StopBit As DataStopBit, ByVal BufferSize As Integer)
         Close()
         m_Client = New System.Net.Sockets.TcpClient
         m_Client.NoDelay = True
         Try
-            m_Client.Connect(System.Net.IPAddress.Loopback, CInt(BasePort) + Port)
+            m_Client.Connect(System.Net.IPAddress.Loopback, TcpPort(Port))
         Catch
             m_Client = Nothing
             Throw

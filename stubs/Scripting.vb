@@ -111,13 +111,19 @@ Namespace Scripting
 
         Friend Sub New(ByVal Path As String)
             Dim d As String
-            For Each d In System.IO.Directory.GetDirectories(Path)
+            ' In name order, as NTFS lists them
+            For Each d In Sorted(System.IO.Directory.GetDirectories(Path))
                 m_List.Add(New Folder(d))
             Next
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return m_List.GetEnumerator()
+        End Function
+
+        Friend Shared Function Sorted(ByVal Names() As String) As String()
+            Array.Sort(Names, StringComparer.OrdinalIgnoreCase)
+            Return Names
         End Function
 
     End Class
@@ -129,7 +135,7 @@ Namespace Scripting
 
         Friend Sub New(ByVal Path As String)
             Dim f As String
-            For Each f In System.IO.Directory.GetFiles(Path)
+            For Each f In Folders.Sorted(System.IO.Directory.GetFiles(Path))
                 m_List.Add(New File(f))
             Next
         End Sub
