@@ -3,8 +3,6 @@
 ''' </summary>
 Public Class MainWindowTests
 
-    Private Shared ReadOnly Header As String(,) = {{"TYPE:", "VES"}, {"LOCALITY:", "Hill"}, {"OPERATOR:", "Jan"}, {"DATE:", "2026-01-02"}, {"NOTE:", "first"}, {"", ""}}
-
     ''' <summary>
     ''' Data folder with projects A (a VES and a 2DM file) and B (an SP file).
     ''' </summary>
@@ -12,9 +10,9 @@ Public Class MainWindowTests
         Dim Data As String = NewFolder("data")
         Directory.CreateDirectory(Data & "/A")
         Directory.CreateDirectory(Data & "/B")
-        WriteSurvey(Data & "/A/Line1.ves", Header)
-        WriteSurvey(Data & "/A/Grid.2dm", {{"LOCALITY:", "Field"}})
-        WriteSurvey(Data & "/B/Spot.sp", {{"OPERATOR:", "Eva"}})
+        WriteFile(Data & "/A/Line1.ves", "TYPE:|VES", "LOCALITY:|Hill", "OPERATOR:|Jan", "DATE:|2026-01-02", "NOTE:|first", "", "NOTE:|not header")
+        WriteFile(Data & "/A/Grid.2dm", "LOCALITY:|Field")
+        WriteFile(Data & "/B/Spot.sp", "OPERATOR:|Eva")
         File.WriteAllText(Data & "/B/readme.txt", "not a survey")
         Return Data
     End Function

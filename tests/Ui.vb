@@ -50,17 +50,10 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Survey file with header lines (key, value) and tab-separated rows.
+    ''' Writes a text file, "|" standing for a tab.
     ''' </summary>
-    Public Sub WriteSurvey(ByVal Path As String, ByVal Header As String(,), ByVal ParamArray Rows() As String)
-        Dim s As New Text.StringBuilder
-        For i As Integer = 0 To Header.GetUpperBound(0)
-            s.Append(Header(i, 0) & vbTab & Header(i, 1) & vbCrLf)
-        Next
-        For Each r As String In Rows
-            s.Append(r.Replace("|", vbTab) & vbCrLf)
-        Next
-        File.WriteAllText(Path, s.ToString())
+    Public Sub WriteFile(ByVal Path As String, ByVal ParamArray Lines() As String)
+        File.WriteAllText(Path, String.Join(vbCrLf, Lines).Replace("|", vbTab) & vbCrLf)
     End Sub
 
     ''' <summary>
@@ -72,12 +65,12 @@ Public Module Ui
 
     ''' <summary>
     ''' Runs the program's Sub Main; Script runs on the main window once it is shown, then the
-    ''' window is closed. Fails when a dialog expected was not shown or the run took over a minute.
+    ''' window is closed. Fails when a dialog expected was not shown or the run took over 30 s.
     ''' </summary>
     Public Sub Run(ByVal Script As Action(Of Form))
         Dim Main As Form = Nothing
         Dim Ready As Boolean = False
-        Dim Deadline As Date = Now.AddSeconds(60)
+        Dim Deadline As Date = Now.AddSeconds(30)
         Dim Started As Boolean = False
         ' The timer answers dialogs; the script runs as a posted call, since a timer does not tick
         ' again while its own tick waits for a dialog
@@ -90,10 +83,10 @@ Public Module Ui
         AddHandler Answering.Tick,
             Sub()
                 Dim Forms As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
-                If Main Is Nothing AndAlso Forms.Count > 0 Then
+                If Main Is Nothing AndAlso Forms.Any(Function(f) f.GetType().Name = "frmMain") Then
                     ' Seen first inside a dialog of its Load, the window is ready once shown
-                    Main = Forms(0)
-                    Ready = Forms.Count = 1
+                    Main = Forms.First(Function(f) f.GetType().Name = "frmMain")
+                    Ready = Not Forms.Any(Function(f) f IsNot Main AndAlso f.Visible)
                     AddHandler Main.Shown, Sub() Ready = True
                 End If
                 Try
@@ -242,7 +235,7 @@ Public Module Ui
         Return Function(f)
                    If f.Name <> "frmDataFilter" Then Return False
                    Said.Add(Describe(f))
-                   Fill(f)
+                   If Fill IsNot Nothing Then Fill(f)
                    ButtonOf(f, "OK").PerformClick()
                    Return True
                End Function
