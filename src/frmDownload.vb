@@ -14,7 +14,7 @@ Friend Class frmDownload
 		InitializeComponent()
 	End Sub
 
-	Private Sub frmDownload_Shown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Shown
+	Private Sub frmDownload_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Dim Header() As Byte
 		Dim FileType As Short
 		Dim n As Short

@@ -90,6 +90,7 @@ Public Module Ui
                     AddHandler Main.Shown, Sub() Ready = True
                 End If
                 Try
+                    If WaitsForDevice() Then Exit Sub
                     For Each f As Form In Forms
                         If f IsNot Main AndAlso f.Visible AndAlso Answers.Count > 0 AndAlso Answers.Peek()(f) Then
                             Answers.Dequeue()
@@ -104,6 +105,7 @@ Public Module Ui
                     For i As Integer = Forms.Count - 1 To 0 Step -1
                         Forms(i).Close()
                     Next
+                    Application.ExitThread()
                 ElseIf Ready And Not Started Then
                     Started = True
                     Main.BeginInvoke(New MethodInvoker(
@@ -129,6 +131,15 @@ Public Module Ui
         Assert.True(Failure Is Nothing, Failure)
         Assert.True(Left = 0, Left & " expected dialog(s) not shown; said: " & String.Join(" / ", Said))
     End Sub
+
+    ''' <summary>
+    ''' True while the program pumps messages only to wait for the device, not for the user.
+    ''' </summary>
+    Private Function WaitsForDevice() As Boolean
+        Dim Frames As String() = New Diagnostics.StackTrace().GetFrames().Select(Function(f) f.GetMethod().Name).ToArray()
+        Dim i As Integer = Array.LastIndexOf(Frames, "DoEvents")
+        Return i >= 0 AndAlso {"ReceiveData", "ReceiveCData", "Connect"}.Contains(Frames(i + 1))
+    End Function
 
     Private Sub Fail(ByVal Message As String)
         If Failure Is Nothing Then Failure = Message
