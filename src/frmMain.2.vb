@@ -487,8 +487,10 @@ ErrHandler:
         ' Sets of the Methods folder that are not in ARES follow unchecked
         FSys = New Scripting.FileSystemObject
         For Each fF In FSys.GetFolder(VB6.GetPath & "\Methods").Files
-            j = InStrRev(fF.Name, ".")
-            If InStr("|vss|mcs|m3s|", "|" & LCase(Mid(fF.Name, j + 1)) & "|") > 0 And Not lstSets.Items.Contains(fF.Name) Then lstSets.Items.Add(fF.Name, False)
+            Select Case LCase(Mid(fF.Name, InStrRev(fF.Name, ".") + 1))
+                Case "vss", "mcs", "m3s"
+                    If Not lstSets.Items.Contains(fF.Name) Then lstSets.Items.Add(fF.Name, False)
+            End Select
         Next
 
         lstSets.Dock = DockStyle.Fill

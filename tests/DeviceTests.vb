@@ -29,7 +29,10 @@ Public Class DeviceTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Device IsNot Nothing AndAlso Not Device.HasExited Then Device.Kill()
+        If Device IsNot Nothing AndAlso Not Device.HasExited Then
+            Device.Kill()
+            Device.WaitForExit()
+        End If
     End Sub
 
     Private Shared Function Bytes(ByVal Count As Integer) As Byte()

@@ -65,7 +65,7 @@ Public Module Ui
 
     ''' <summary>
     ''' Runs the program's Sub Main; Script runs on the main window once it is shown, then the
-    ''' window is closed. Fails when a dialog expected was not shown or the run took over 30 s.
+    ''' window is closed. Fails when a dialog expected was not shown; ends the test run when one stays open over 30 s.
     ''' </summary>
     Public Sub Run(ByVal Script As Action(Of Form))
         Dim Main As Form = Nothing
@@ -100,12 +100,10 @@ Public Module Ui
                 Catch ex As Exception
                     Fail(ex.ToString())
                 End Try
-                If Now > Deadline Or Failure IsNot Nothing Then
-                    Fail("timed out; open: " & String.Join(" / ", Forms.Select(Function(f) Describe(f))))
-                    For i As Integer = Forms.Count - 1 To 0 Step -1
-                        Forms(i).Close()
-                    Next
-                    Application.ExitThread()
+                If Now > Deadline Then
+                    ' A dialog left open cannot be unwound from here: the run ends with the reason
+                    Console.Error.WriteLine("FAILED: timed out; open: " & String.Join(" / ", Forms.Select(Function(f) Describe(f))) & "; said: " & String.Join(" / ", Said) & "; " & Failure)
+                    Environment.Exit(1)
                 ElseIf Ready And Not Started Then
                     Started = True
                     Main.BeginInvoke(New MethodInvoker(

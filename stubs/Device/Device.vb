@@ -1,6 +1,6 @@
 ' Stand-in for the instrument, which these machines lack (see README and DEVICE.md): a console
 ' program that serves the files of FOLDER as the device's memory on COM port N, reached through
-' the Rs232 stand-in, one session after another until stopped. The line opened at 19200 baud is
+' the Rs232 stand-in, session after session until stopped. The line opened at 19200 baud is
 ' the patch mode of Options > Upgrade; any other is the command mode of Functions.vb.
 ' Usage: AresDevice FOLDER [N]
 Module Device
@@ -11,7 +11,6 @@ Module Device
         Dim Port As Integer = 1
         Dim Listener As System.Net.Sockets.TcpListener
         Dim Line As Rs232
-        Dim Settings As String
 
         Folder = Args(0)
         If Args.Length > 1 Then Port = CInt(Args(1))
@@ -19,16 +18,24 @@ Module Device
         Listener.Start()
         Console.WriteLine("ARES device stand-in: " & Folder & " on COM" & Port)
         Do
+            ' Each session has a thread of its own, so a new one is served while the last is still
+            ' noticing that its line was closed
             Line = New Rs232
             Line.Open(Listener.AcceptTcpClient())
-            ' The first line holds the line settings: baud, bits, parity, stop bits
-            Settings = ""
-            Do While Line.IsOpen AndAlso Not Settings.EndsWith(vbLf)
-                If Line.Read(1) = 1 Then Settings = Settings & Chr(Line.InputStream(0))
-            Loop
-            If Settings.StartsWith("19200 ") Then PatchSession(Line) Else CommandSession(Line)
-            Line.Close()
+            Dim Session As New System.Threading.Thread(AddressOf Serve)
+            Session.Start(Line)
         Loop
+    End Sub
+
+    Private Sub Serve(ByVal Session As Object)
+        Dim Line As Rs232 = Session
+        Dim Settings As String = ""
+        ' The first line holds the line settings: baud, bits, parity, stop bits
+        Do While Line.IsOpen AndAlso Not Settings.EndsWith(vbLf)
+            If Line.Read(1) = 1 Then Settings = Settings & Chr(Line.InputStream(0))
+        Loop
+        If Settings.StartsWith("19200 ") Then PatchSession(Line) Else CommandSession(Line)
+        Line.Close()
     End Sub
 
     ''' <summary>
