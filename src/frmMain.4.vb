@@ -85,7 +85,7 @@ Partial Friend Class frmMain
                 sLine = Split(Line_Renamed, vbTab)
                 ' A new output file starts whenever X or Y differs from the previous line, so a
                 ' location's rows must be consecutive in the source.
-                If (ProfileXOld = Val(sLine(0))) = False Or (ProfileYOld = Val(sLine(1))) = False Then
+                If (ProfileXOld = CSng(Val(sLine(0)))) = False Or (ProfileYOld = CSng(Val(sLine(1)))) = False Then
                     'Change location
                     ProfileXOld = Val(sLine(0))
                     ProfileYOld = Val(sLine(1))

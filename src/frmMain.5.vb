@@ -118,7 +118,7 @@ Partial Friend Class frmMain
                 ' Later files must list the same window times as the first file. Any mismatch sets
                 ' the count to 0, which disables IP selection for the whole export.
                 For i = 1 To IPWindowN
-                    If ChargeNumber(i - 1) <> Val(Line(i)) Then
+                    If ChargeNumber(i - 1) <> CSng(Val(Line(i))) Then
                         IPWindowN = 0
                     End If
                 Next i

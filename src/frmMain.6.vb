@@ -70,7 +70,7 @@ Partial Friend Class frmMain
 				Next 
 			Else
 				For i = 1 To iIPWindowDim
-					If iDelay(i - 1) <> Val(s(i)) Then iIPWindowDim = 0
+					If iDelay(i - 1) <> CSng(Val(s(i))) Then iIPWindowDim = 0
 				Next 
 			End If
 			

@@ -96,7 +96,7 @@ Partial Friend Class frmMain
                 Next
             Else
                 For j = 1 To NoOfIPWindow
-                    If IPArray(j - 1) <> Val(DataRow(j)) Then NoOfIPWindow = 0
+                    If IPArray(j - 1) <> CSng(Val(DataRow(j))) Then NoOfIPWindow = 0
                 Next
             End If
 

@@ -78,7 +78,7 @@ Partial Friend Class frmMain
 			Else
 				'Check if IPWindow has the same
 				For I = 1 To iwin
-					If IPWindow(I - 1) <> Val(vals(I)) Then
+					If IPWindow(I - 1) <> CSng(Val(vals(I))) Then
 						iwin = 0
 					End If
 				Next

@@ -447,7 +447,7 @@ Expected_Error:
                 s = Split(InputStream.ReadLine, Chr(9))
                 ' A new output file starts whenever profile or station changes, giving one file
                 ' per sounding, numbered by PerID.
-                If Profile <> Val(s(0)) Or Station <> Val(s(1)) Then
+                If Profile <> CSng(Val(s(0))) Or Station <> CSng(Val(s(1))) Then
                     Profile = Val(s(0))
                     Station = Val(s(1))
                     If Not OutputStream Is Nothing Then

@@ -86,7 +86,7 @@ Partial Friend Class frmMain
         Next n
       Else
         For n = 1 To WNDNumber
-          If Windows(n - 1) <> Val(FieldParts(n)) Then
+          If Windows(n - 1) <> CSng(Val(FieldParts(n))) Then
             WNDNumber = 0
           End If
         Next n

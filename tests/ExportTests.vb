@@ -19,8 +19,8 @@ Public Class ExportTests
     Private Sub Ves(ByVal Name As String, ByVal Arr As String)
         WriteFile(Folder & "/" & Name & ".ves", "TYPE:|VES", "LOCALITY:|Hill", "OPERATOR:|Jan", "NOTE:|ves", "DATE:|2026-01-02", "PROFILE:|1", "ARRAY:|" & Arr, "SPACING:|1", "IP:|0.1|0.2", "",
                   "X|Y|C1|C2|P1|P2|I|U|SP|Res|Dev|IP1|IP1dev|IP2|IP2dev",
-                  "0|0|-3|3|-1|1|100|50|0|40|1|5|1|6|1",
-                  "0|0|-6|6|-1|1|100|20|0|45|1|7|1|8|1",
+                  "0|12.3|-3|3|-1|1|100|50|0|40|1|5|1|6|1",
+                  "0|12.3|-6|6|-1|1|100|20|0|45|1|7|1|8|1",
                   "0|10|-3|3|-1|1|100|50|0|55|1|9|1|10|1")
     End Sub
 
@@ -75,7 +75,7 @@ Public Class ExportTests
         Ves("V1", "WS")
         Expect(Click("Ok"))
         Export({"V1"}, Sub(Main) Press(Main, "btnIPI2Win"))
-        Assert.Equal({"Hill, 2026-01-02", "Profile:|0|Station:|0", "2", "3|40", "6|45", "0.0 0.0"}, Lines("V1.ves1.sdg").Select(Function(l) l.Replace(vbTab, "|")))
+        Assert.Equal({"Hill, 2026-01-02", "Profile:|0|Station:|12.3", "2", "3|40", "6|45", "0.0 0.0"}, Lines("V1.ves1.sdg").Select(Function(l) l.Replace(vbTab, "|")))
         Assert.Equal({"-2", "3|55|10", "0.0 0.0"}, Lines("V1.ves2.ip2.sdg").Skip(2).Select(Function(l) l.Replace(vbTab, "|")))
         Assert.Equal(6, Directory.GetFiles(Folder, "*.sdg").Length)
         Assert.Contains("V1.ves2.ip1.sdg", Said(0))
@@ -87,7 +87,7 @@ Public Class ExportTests
         Expect(Click("Ok"))
         Export({"V1"}, Sub(Main) Press(Main, "btnIx1D"))
         ' Wenner-Schlumberger rows carry the potential electrode spacing too
-        Assert.Equal({"Hill, 2026-01-02", "Profile:|0|Station:|0", "3|2|40|5", "6|2|45|7", "0.0 0.0"}, Lines("V1.ves1.ip1.dat").Select(Function(l) l.Replace(vbTab, "|")))
+        Assert.Equal({"Hill, 2026-01-02", "Profile:|0|Station:|12.3", "3|2|40|5", "6|2|45|7", "0.0 0.0"}, Lines("V1.ves1.ip1.dat").Select(Function(l) l.Replace(vbTab, "|")))
         Assert.Equal(6, Directory.GetFiles(Folder, "*.dat").Length)
         Assert.Contains("Export into IX1D format:", Said(0))
     End Sub
@@ -150,19 +150,21 @@ Public Class ExportTests
     <Fact>
     Public Sub Res3DInvWritesTheGridWithAndWithoutAnIpWindow()
         Dm3("G1")
+        Dm3("G2")
         Expect(Filter(Sub(f)
                           Find(Of ComboBox)(f, "cboIPWindow").SelectedIndex = 1
                           SetText(f, "txtIPMax", "100")
                           SetText(f, "txtVoltage", "100")
                       End Sub))
-        Expect(Click("OK", "Exported 1 points into ""G1.dat"" file."))
+        Expect(Click("OK", "Exported 2 points into ""G1.dat"" file."))
         ' IP windows with a low minimal voltage only warn
         Expect(Filter(Nothing))
         Expect(Click("OK", "Warning: Minimal measured potential is too low for IP measure!"))
         Expect(Click("OK", "Exported 2 points"))
-        Export({"G1"}, Sub(Main)
+        Export({"G1", "G2"}, Sub(Main)
                            Press(Main, "btnRes3DInv")
-                           Assert.Equal({"Plot, Grid #9", "3", "3", "2", "1", "1", "1", "IP present", "Chargeability", "msec", ".02", ".1", "100|200|102|200|104|200|104|201|50| 50", "0"}, Lines("G1.dat").Take(14).Select(Function(l) l.Replace(vbTab, "|")))
+                           Assert.Equal({"Plot, Grid #9", "3", "3", "2", "1", "1", "2", "IP present", "Chargeability", "msec", ".02", ".1", "100|200|102|200|104|200|104|201|50| 50", "100|200|102|200|104|200|104|201|50| 50", "0"}, Lines("G1.dat").Take(15).Select(Function(l) l.Replace(vbTab, "|")))
+                           SelectFiles(Main, "G1")
                            ClickMenu(Main, "Data", "Export", "Res2DInv / Res3DInv")
                        End Sub)
         Assert.Equal({"1", "2", "100|200|102|200|104|200|104|201|50", "104|201|102|201|100|201|100|202|60", "0"}, Lines("G1.dat").Skip(5).Take(5).Select(Function(l) l.Replace(vbTab, "|")))
@@ -206,15 +208,26 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub FilesWithOtherIpWindowsAreMergedWithoutIp()
+    Public Sub FilesWithTheSameIpWindowsAreMergedWithIpOthersWithout()
         Dm2("L1", "0.1|0.2|0", DmRows(0))
-        Dm2("L2", "0.1|0.3|0", DmRows(1))
+        Dm2("L2", "0.1|0.2|0", DmRows(1))
+        Dm2("L3", "0.1|0.3|0", DmRows(1))
+        Expect(Filter(Sub(f)
+                          Find(Of ComboBox)(f, "cboIPWindow").SelectedIndex = 1
+                          SetText(f, "txtVoltage", "100")
+                      End Sub))
+        Expect(Click("OK", "Exported 2 points"))
         Expect(Filter(Sub(f)
                           Assert.False(Find(Of ComboBox)(f, "cboIPWindow").Enabled)
                           Assert.Equal(2, Find(Of ComboBox)(f, "cboSourceFile").Items.Count)
                       End Sub))
         Expect(Click("OK", "Exported 2 points"))
-        Export({"L1", "L2"}, Sub(Main) Press(Main, "btnRes2DInv"))
+        Export({"L1", "L2"}, Sub(Main)
+                                 Press(Main, "btnRes2DInv")
+                                 Assert.Equal({"2", "0", "1", "Chargeability", "msec", ".02", ".1", "12|2|2|50.5| 50", "14|2|2|60| 70", "0"}, Lines("L1.dat").Skip(3).Take(10).Select(Function(l) l.Replace(vbTab, "|")))
+                                 SelectFiles(Main, "L1", "L3")
+                                 Press(Main, "btnRes2DInv")
+                             End Sub)
         Assert.Equal({"2", "0", "0", "12|2|2|50.5", "14|2|2|60", "0"}, Lines("L1.dat").Skip(3).Take(6).Select(Function(l) l.Replace(vbTab, "|")))
     End Sub
 
