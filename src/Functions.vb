@@ -250,13 +250,12 @@ Module Functions
 
         timeout = DateAndTime.Timer + 1
         Do
+            If DateAndTime.Timer > timeout Then Exit Function
             System.Windows.Forms.Application.DoEvents()
             If m_CommPort.Read(1) = 1 Then
                 If m_CommPort.InputStream(0) = cSYNC Then Exit Do
             End If
-        Loop Until DateAndTime.Timer > timeout
-
-        If DateAndTime.Timer > timeout Then Exit Function
+        Loop
 
         InvertNext = False
         Lenght = True
@@ -318,13 +317,12 @@ Module Functions
 
         timeout = DateAndTime.Timer + 1
         Do
+            If DateAndTime.Timer > timeout Then Exit Function
             System.Windows.Forms.Application.DoEvents()
             If m_CommPort.Read(1) = 1 Then
                 If m_CommPort.InputStream(0) = cSYNC Then Exit Do
             End If
-        Loop Until DateAndTime.Timer > timeout
-
-        If DateAndTime.Timer > timeout Then Exit Function
+        Loop
 
         InvertNext = False
         Lenght = True

@@ -1,7 +1,8 @@
 ' Stand-in for the serial-port class the program calls (the class it stands for rests on Windows
 ' DLLs). Port N is a loopback TCP connection to the device stand-in on the TCP port
 ' ARES_DEVICE_PORT (default 47000) plus N; opening it passes the line settings to the other end as
-' one text line "baud bits parity stopbits". A port with nothing listening fails to open.
+' one text line "baud bits parity stopbits". A port with nothing listening fails to open; once the
+' other end has gone, writes are dropped and reads find nothing, as on a serial line.
 Public Class Rs232
 
     Public Enum DataParity
@@ -92,7 +93,7 @@ Public Class Rs232
     End Property
 
     Public Sub Write(ByVal Buffer() As Byte)
-        m_Client.GetStream().Write(Buffer, 0, Buffer.Length)
+        If IsOpen Then m_Client.GetStream().Write(Buffer, 0, Buffer.Length)
     End Sub
 
     Public Sub ClearInputBuffer()

@@ -69,6 +69,30 @@ Public Class DeviceTests
         Assert.False(File.Exists(Data & "/P/Skipped.2dm"))
     End Sub
 
+    <Fact>
+    Public Sub DeviceGoneWhileTheDownloadDialogIsOpen()
+        WriteFile(Memory & "/Grid.2dm", "TYPE:|2DM", "LOCALITY:|Field")
+        StartDevice(7)
+        Seed(Data, "Communication_port", "7")
+        Expect(Function(f)
+                   If f.Name <> "frmDownload" Then Return False
+                   Dispose()
+                   Find(Of ListView)(f, "lstFiles").Items(0).Checked = True
+                   Dim Download As Button = Find(Of Button)(f, "btnDownload")
+                   f.BeginInvoke(New MethodInvoker(AddressOf Download.PerformClick))
+                   Return True
+               End Function)
+        Expect(Click("OK", "Communication error"))
+        Expect(Click("Close"))
+        Expect(Click("OK", "Device not connected!"))
+        Run(Sub(Main)
+                ChooseNode(Main, "P")
+                Press(Main, "btnDownload")
+                Press(Main, "btnDownload")
+            End Sub)
+        Assert.False(File.Exists(Data & "/P/Grid.2dm"))
+    End Sub
+
     ''' <summary>
     ''' Answers the sets dialog: checks the sets named in Checked, unchecks the others.
     ''' </summary>

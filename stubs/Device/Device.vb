@@ -1,4 +1,4 @@
-' Stand-in for the instrument, which these machines lack (see README and DEVICE.md): a console
+' Stand-in for the instrument, which these machines lack (see README): a console
 ' program that serves the files of FOLDER as the device's memory on COM port N, reached through
 ' the Rs232 stand-in, session after session until stopped. The line opened at 19200 baud is
 ' the patch mode of Options > Upgrade; any other is the command mode of Functions.vb.
