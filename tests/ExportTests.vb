@@ -213,6 +213,7 @@ Public Class ExportTests
         Dm2("L2", "0.1|0.2|0", DmRows(1))
         Dm2("L3", "0.1|0.3|0", DmRows(1))
         Expect(Filter(Sub(f)
+                          Assert.Equal(3, Find(Of ComboBox)(f, "cboIPWindow").Items.Count)
                           Find(Of ComboBox)(f, "cboIPWindow").SelectedIndex = 1
                           SetText(f, "txtVoltage", "100")
                       End Sub))
