@@ -130,8 +130,8 @@ Friend Class clsINIFile
                 If nd2.Name = "folder" And nd2.ChildNodes.Count = 2 Then
                     If nd2.FirstChild.Name = "name" AndAlso nd2.LastChild.Name = "value" Then
                         Dim pair() As String = {"", ""}
-                        pair(0) = nd2.FirstChild.FirstChild.Value
-                        pair(1) = nd2.LastChild.FirstChild.Value
+                        pair(0) = nd2.FirstChild.InnerText
+                        pair(1) = nd2.LastChild.InnerText
                         keysList.Add(pair)
                     End If
                 End If
@@ -183,9 +183,8 @@ Friend Class clsINIFile
                     If pnode.ChildNodes.Item(i).FirstChild.Name = "name" AndAlso pnode.ChildNodes.Item(i).LastChild.Name = "value" Then
                         ' An entry is removed only when both its name and its value match, so
                         ' entries with the same name but another value stay.
-                        If pnode.ChildNodes.Item(i).FirstChild.FirstChild.Value = Key AndAlso pnode.ChildNodes.Item(i).LastChild.FirstChild.Value = Value Then
+                        If pnode.ChildNodes.Item(i).FirstChild.InnerText = Key AndAlso pnode.ChildNodes.Item(i).LastChild.InnerText = Value Then
                             pnode.ChildNodes.Item(i).ParentNode.RemoveChild(pnode.ChildNodes.Item(i))
-                        i = i - 1
                         End If
                     End If
                 End If

@@ -151,10 +151,11 @@ READ_FOLDER:
         If FList.Count = 0 Then
             f = New System.Windows.Forms.FolderBrowserDialog
             f.Description = "Select path to store downloaded data"
-            f.ShowDialog()
-            INIFile.WriteKey("DATA_FOLDERS", "Measured data", f.SelectedPath)
-            System.IO.Directory.CreateDirectory(f.SelectedPath)
-            GoTo READ_FOLDER
+            If f.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                INIFile.WriteKey("DATA_FOLDERS", "Measured data", f.SelectedPath)
+                System.IO.Directory.CreateDirectory(f.SelectedPath)
+                GoTo READ_FOLDER
+            End If
         End If
         nf = 0
         ' Each settings entry is a (name, path) pair. nf counts only nodes actually added, so
@@ -440,7 +441,6 @@ ErrHandler:
 #End Region
 #Region "Handles mnuHelp"
     Public Sub mnuHelp_Click(sender As Object, e As System.EventArgs) Handles mnuHelp.Click
-        ShellExecute(Me.Handle.ToInt32, "open", VB6.GetPath() & "\Manual_en.pdf", vbNullString, VB6.GetPath(), 0)
         ShellExecute(Me.Handle.ToInt32, "open", VB6.GetPath() & "\Manual_en.pdf", vbNullString, VB6.GetPath(), 0)
     End Sub
     Public Sub mnuHelp_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp.Popup

@@ -135,14 +135,13 @@ Partial Friend Class frmMain
 
         FSys = New Scripting.FileSystemObject
         fOldFile = FSys.OpenTextFile(OldFileName, Scripting.IOMode.ForReading, False, Scripting.Tristate.TristateFalse)
+        ' The handler is armed once the source is open, so a failure to open it propagates to the
+        ' caller. Errors while opening the output or reading or splitting lines close the
+        ' streams and report a format error.
+        On Error GoTo ErrorHandler
         ' Opening for writing with create set replaces any existing output, which is why the
         ' overwrite prompt comes first.
         fNewFile = FSys.OpenTextFile(NewFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
-
-        ' The handler is armed only after both streams are open, so failures while opening
-        ' propagate to the caller. Errors while reading or splitting lines close both streams
-        ' and report a format error.
-        On Error GoTo ErrorHandler
 
         ' Skip line
         fOldFile.SkipLine()
@@ -186,9 +185,8 @@ Partial Friend Class frmMain
         Exit Function
 
 ErrorHandler:
-        ' Both streams are always open here, because the handler is armed only after both were
-        ' opened.
-        fNewFile.Close()
+        ' The source is always open here; the output is when it could be opened.
+        If Not fNewFile Is Nothing Then fNewFile.Close()
         fOldFile.Close()
         MsgBox("File format error: " & OldFileName, MsgBoxStyle.Critical)
         ExportSP2XYZ = False
@@ -254,9 +252,8 @@ ErrorHandler:
 
         FSys = New Scripting.FileSystemObject
         fOldFile = FSys.OpenTextFile(OldFileName, Scripting.IOMode.ForReading, False, Scripting.Tristate.TristateFalse)
-        fNewFile = FSys.OpenTextFile(NewFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
-
         On Error GoTo ErrorHandler
+        fNewFile = FSys.OpenTextFile(NewFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
 
         ' Skip line
         fOldFile.SkipLine()
@@ -318,7 +315,7 @@ ErrorHandler:
         Exit Function
 
 ErrorHandler:
-        fNewFile.Close()
+        If Not fNewFile Is Nothing Then fNewFile.Close()
         fOldFile.Close()
         MsgBox("File format error: " & OldFileName, MsgBoxStyle.Critical)
         ExportRP2XYZ = False
@@ -380,9 +377,8 @@ ErrorHandler:
 
         FSys = New Scripting.FileSystemObject
         fOldFile = FSys.OpenTextFile(OldFileName, Scripting.IOMode.ForReading, False, Scripting.Tristate.TristateFalse)
-        fNewFile = FSys.OpenTextFile(NewFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
-
         On Error GoTo ErrorHandler
+        fNewFile = FSys.OpenTextFile(NewFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
 
         ' Skip line
         fOldFile.SkipLine()
@@ -444,7 +440,7 @@ ErrorHandler:
         Exit Function
 
 ErrorHandler:
-        fNewFile.Close()
+        If Not fNewFile Is Nothing Then fNewFile.Close()
         fOldFile.Close()
         MsgBox("File format error: " & OldFileName, MsgBoxStyle.Critical)
         ExportVES2XYZ = False

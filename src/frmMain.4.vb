@@ -69,6 +69,7 @@ Partial Friend Class frmMain
                 Case "RPD" : Array_Renamed = 2
                 Case "PP" : Array_Renamed = 3
                 Case Else : MsgBox("This array is not support by IPI2Win")
+                    txtS.Close()
                     Exit Function
             End Select
             ' On IP passes the array code is written negated, e.g. WA becomes -1.
@@ -119,6 +120,7 @@ Partial Friend Class frmMain
                     ' Cancelling the dialog ends the whole export and returns False; files already
                     ' written are kept.
                     If SFileName = "" Or SaveCancel <> DialogResult.OK Then
+                        txtS.Close()
                         Exit Function
                     End If
                     Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor

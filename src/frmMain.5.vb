@@ -118,7 +118,7 @@ Partial Friend Class frmMain
                 ' Later files must list the same window times as the first file. Any mismatch sets
                 ' the count to 0, which disables IP selection for the whole export.
                 For i = 1 To IPWindowN
-                    If ChargeNumber(i - 1) <> CSng(Val(Line(i))) Then
+                    If i > UBound(Line) OrElse ChargeNumber(i - 1) <> CSng(Val(Line(i))) Then
                         IPWindowN = 0
                     End If
                 Next i
@@ -136,9 +136,9 @@ Partial Friend Class frmMain
 
             Do While dsf.AtEndOfStream = False
                 Line = Split(dsf.ReadLine, vbTab)
-                ' Rows with fewer than nine tab fields end the data, so text after the readings is
+                ' Rows with fewer than ten tab fields end the data, so text after the readings is
                 ' never parsed as a reading.
-                If UBound(Line) < 8 Then Exit Do 'end of header or info at end of file
+                If UBound(Line) < 9 Then Exit Do 'end of header or info at end of file
                 k = k + 1
                 Processing = True
                 For i = 1 To frm.cboMethod.Items.Count
@@ -310,8 +310,7 @@ SetCriteria:
                 Call dsf.SkipLine()
                 Line = Split(dsf.ReadLine, vbTab)
                 ' Keeps the smallest spacing found across all files. It is written once in the
-                ' header and is also the spacing used for the positions of every file below, not
-                ' each file's own value.
+                ' header; the positions below use each file's own value.
                 DatafileDistperAppMeter = IIf(DatafileDistperAppMeter < Val(Line(1)), DatafileDistperAppMeter, Val(Line(1)))
 
                 '*** SKIP UNUSED LINES
@@ -326,7 +325,7 @@ SetCriteria:
 
             Do While dsf.AtEndOfStream = False
                 Line = Split(dsf.ReadLine, vbTab)
-                If UBound(Line) < 8 Then Exit Do 'end of header or info at end of file
+                If UBound(Line) < 9 Then Exit Do 'end of header or info at end of file
                 Processing = True
                 ' A row is kept only if every test passes: method ID, current, voltage,
                 ' resistivity range and error, and the IP window when one is selected.
@@ -421,7 +420,8 @@ SetCriteria:
             Call dsf.SkipLine()
             Call dsf.SkipLine()
             Call dsf.SkipLine()
-            Call dsf.SkipLine()
+            Line = Split(dsf.ReadLine, vbTab)
+            DatafileDistperAppMeter = Val(Line(1))
             Call dsf.SkipLine()
             Call dsf.SkipLine()
             Call dsf.SkipLine()
@@ -432,7 +432,7 @@ SetCriteria:
 
             Do While dsf.AtEndOfStream = False
                 Line = Split(dsf.ReadLine, vbTab)
-                If UBound(Line) < 8 Then Exit Do 'end of header or info at end of file
+                If UBound(Line) < 9 Then Exit Do 'end of header or info at end of file
                 Processing = True
                 Processing = Processing And (Compatibility.VB6.GetItemData(frm.cboMethod, frm.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(Line(4)))))
                 Processing = Processing And Val(Line(5)) >= di_mA
@@ -557,6 +557,8 @@ CloseWin:
 ExportToRes2DInvError:
 
         frm = Nothing
+        If Not dsf Is Nothing Then dsf.Close()
+        If Not ts Is Nothing Then ts.Close()
         dsf = Nothing
         ts = Nothing
 

@@ -70,7 +70,7 @@ Partial Friend Class frmMain
 				Next 
 			Else
 				For i = 1 To iIPWindowDim
-					If iDelay(i - 1) <> CSng(Val(s(i))) Then iIPWindowDim = 0
+					If i > UBound(s) OrElse iDelay(i - 1) <> CSng(Val(s(i))) Then iIPWindowDim = 0
 				Next 
 			End If
 			
@@ -80,9 +80,9 @@ Partial Friend Class frmMain
 			SourceFile.SkipLine()
 			Do Until SourceFile.AtEndOfStream
 				s = Split(SourceFile.ReadLine, vbTab)
-				' A row with fewer than 9 fields ends reading of this file; it is not just
+				' A row with fewer than 10 fields ends reading of this file; it is not just
 				' skipped.
-				If UBound(s) < 8 Then Exit Do
+				If UBound(s) < 9 Then Exit Do
 				iDataCount = iDataCount + 1
 				
 				' Existed stays True only while the method is not yet listed, so each method code
@@ -222,7 +222,8 @@ Partial Friend Class frmMain
 				SourceFile.SkipLine()
 				SourceFile.SkipLine()
 				s = Split(SourceFile.ReadLine, vbTab)
-				' The smallest spacing of all files is used, e.g. 2.5 and 5 give 2.5.
+				' The header takes the smallest spacing of all files, e.g. 2.5 and 5 give 2.5. The
+				' positions use each file's own spacing.
 				ElectrodeSpacing = IIf(ElectrodeSpacing < Val(s(1)), ElectrodeSpacing, Val(s(1)))
 				SourceFile.SkipLine()
 				SourceFile.SkipLine()
@@ -234,7 +235,7 @@ Partial Friend Class frmMain
 			
 			Do Until SourceFile.AtEndOfStream
 				s = Split(SourceFile.ReadLine, vbTab)
-				If UBound(s) < 8 Then Exit Do
+				If UBound(s) < 9 Then Exit Do
 				
 				Dim GoodValue As Boolean = True
 				GoodValue = GoodValue And VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(s(4))))
@@ -300,7 +301,8 @@ Partial Friend Class frmMain
 			Dim SourceProf As Single = Val(s(1))
 			SourceFile.SkipLine()
 			SourceFile.SkipLine()
-			SourceFile.SkipLine()
+			s = Split(SourceFile.ReadLine, vbTab)
+			ElectrodeSpacing = Val(s(1))
 			SourceFile.SkipLine()
 			SourceFile.SkipLine()
 			SourceFile.SkipLine()
@@ -309,7 +311,7 @@ Partial Friend Class frmMain
 			
 			Do Until SourceFile.AtEndOfStream
 				s = Split(SourceFile.ReadLine, vbTab)
-				If UBound(s) < 8 Then Exit Do
+				If UBound(s) < 9 Then Exit Do
 				
 				Dim GoodValue As Boolean = True
 				GoodValue = GoodValue And VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(s(4))))
@@ -365,6 +367,8 @@ ExitFunction:
 		
 ErrorHandler: 
 		f = Nothing
+		If Not SourceFile Is Nothing Then SourceFile.Close()
+		If Not DestFile Is Nothing Then DestFile.Close()
 		SourceFile = Nothing
 		DestFile = Nothing
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -96,7 +96,7 @@ Partial Friend Class frmMain
                 Next
             Else
                 For j = 1 To NoOfIPWindow
-                    If IPArray(j - 1) <> CSng(Val(DataRow(j))) Then NoOfIPWindow = 0
+                    If j > UBound(DataRow) OrElse IPArray(j - 1) <> CSng(Val(DataRow(j))) Then NoOfIPWindow = 0
                 Next
             End If
 
@@ -114,9 +114,9 @@ Partial Friend Class frmMain
 
                 DataRow = Split(FileCursor.ReadLine, vbTab)
 
-                ' A row with fewer than nine columns ends the reading of that file. Rows after it
+                ' A row with fewer than ten columns ends the reading of that file. Rows after it
                 ' are ignored in all passes.
-                If UBound(DataRow) < 8 Then Exit While
+                If UBound(DataRow) < 9 Then Exit While
 
                 NumOfData = NumOfData + 1
 
@@ -308,7 +308,7 @@ Partial Friend Class frmMain
                 '### File doesn't check
                 DataRow = Split(FileCursor.ReadLine, vbTab)
 
-                If UBound(DataRow) < 8 Then Exit While
+                If UBound(DataRow) < 9 Then Exit While
 
                 isOK = True
 
@@ -437,7 +437,7 @@ Partial Friend Class frmMain
                 '### File doesn't check
                 DataRow = Split(FileCursor.ReadLine, vbTab)
 
-                If UBound(DataRow) < 8 Then Exit While
+                If UBound(DataRow) < 9 Then Exit While
 
                 isOK = True
                 isOK = isOK And (VB6.GetItemData(frmFilter.cboMethod, frmFilter.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(DataRow(4)))))
@@ -464,7 +464,7 @@ Partial Friend Class frmMain
                     'Change pos. to ARES ProfileInfo
                     'C+
                     Pos = ((NumOfEl - 1 - Val(DataRow(0))) * dn)
-                    FileWrite.Write(Trim(Str(BH1Pos + ox)) & vbTab)
+                    FileWrite.Write(Trim(Str(BH1Pos)) & vbTab)
                     FileWrite.Write(Trim(Str(Pos)) & vbTab)
 
                     'P+
@@ -474,12 +474,12 @@ Partial Friend Class frmMain
 
                     'C-
                     Pos = ((NumOfEl - 1 - Val(DataRow(2))) * dn)
-                    FileWrite.Write(Trim(Str(BH1Pos + ox)) & vbTab)
-                    FileWrite.Write(Trim(Str(Pos + ox)) & vbTab)
+                    FileWrite.Write(Trim(Str(BH1Pos)) & vbTab)
+                    FileWrite.Write(Trim(Str(Pos)) & vbTab)
 
                     'P-
                     Pos = ((Val(DataRow(3)) - NumOfEl + 1) * dn)
-                    FileWrite.Write(Trim(Str(Pos)) & vbTab)
+                    FileWrite.Write(Trim(Str(Pos + ox)) & vbTab)
                     FileWrite.Write("0" & vbTab)
 
                     ' Rho is written as its absolute value. The IP value is written multiplied by
@@ -518,6 +518,8 @@ hell:
 ' message.
 ErrorHandler: 
         frmFilter = Nothing
+        If Not FileCursor Is Nothing Then FileCursor.Close()
+        If Not FileWrite Is Nothing Then FileWrite.Close()
         FileCursor = Nothing
 		FileWrite = Nothing
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -78,7 +78,7 @@ Partial Friend Class frmMain
 			Else
 				'Check if IPWindow has the same
 				For I = 1 To iwin
-					If IPWindow(I - 1) <> CSng(Val(vals(I))) Then
+					If I > UBound(vals) OrElse IPWindow(I - 1) <> CSng(Val(vals(I))) Then
 						iwin = 0
 					End If
 				Next
@@ -88,8 +88,8 @@ Partial Friend Class frmMain
 			infile.SkipLine()
 			Do Until infile.AtEndOfStream
 				vals = Split(infile.ReadLine, vbTab)
-				' A line with fewer than nine fields ends the reading of that file.
-				If UBound(vals) < 8 Then Exit Do
+				' A line with fewer than ten fields ends the reading of that file.
+				If UBound(vals) < 9 Then Exit Do
 				TotPnt = TotPnt + 1
 				
 				'Check if MeasureType is already listed in the dialog
@@ -236,7 +236,7 @@ Partial Friend Class frmMain
 			End If
 			Do Until infile.AtEndOfStream
 				vals = Split(infile.ReadLine, vbTab)
-				If UBound(vals) < 8 Then Exit Do
+				If UBound(vals) < 9 Then Exit Do
 				DoItem = True
 				DoItem = DoItem And VB6.GetItemData(dialog.cboMethod, dialog.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(vals(4))))
 				DoItem = DoItem And Val(vals(5)) >= Current
@@ -335,7 +335,7 @@ Partial Friend Class frmMain
 			infile.SkipLine()
 			Do Until infile.AtEndOfStream
 				vals = Split(infile.ReadLine, vbTab)
-				If UBound(vals) < 8 Then Exit Do
+				If UBound(vals) < 9 Then Exit Do
 				DoItem = True
 				DoItem = DoItem And VB6.GetItemData(dialog.cboMethod, dialog.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(vals(4))))
 				DoItem = DoItem And Val(vals(5)) >= Current
@@ -480,6 +480,8 @@ ExitProcedure:
 		
 errhandler: 
 		dialog = Nothing
+		If Not infile Is Nothing Then infile.Close()
+		If Not outfile Is Nothing Then outfile.Close()
 		infile = Nothing
 		outfile = Nothing
 		

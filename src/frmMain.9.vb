@@ -433,6 +433,7 @@ Expected_Error:
                     GenID = 3
                 Case Else
                     MsgBox("This array is not support by IPI2Win", MsgBoxStyle.OkOnly)
+                    InputStream.Close()
                     Exit Function
             End Select
             ' A negative GenID marks passes after the first.
@@ -479,7 +480,7 @@ Expected_Error:
                     End If
                     ' DlgResult changes only when the save dialog is shown, so cancelling it ends
                     ' the whole export.
-                    If CurSourceFileName = "" Or DlgResult <> System.Windows.Forms.DialogResult.OK Then Exit Function
+                    If CurSourceFileName = "" Or DlgResult <> System.Windows.Forms.DialogResult.OK Then InputStream.Close() : Exit Function
                     Cursor.Current = Cursors.WaitCursor
                     OutputStream = FSys.OpenTextFile(CurSourceFileName, Scripting.IOMode.ForWriting, True, Scripting.Tristate.TristateFalse)
                     'Write header

@@ -86,7 +86,7 @@ Partial Friend Class frmMain
         Next n
       Else
         For n = 1 To WNDNumber
-          If Windows(n - 1) <> CSng(Val(FieldParts(n))) Then
+          If n > UBound(FieldParts) OrElse Windows(n - 1) <> CSng(Val(FieldParts(n))) Then
             WNDNumber = 0
           End If
         Next n
@@ -99,9 +99,9 @@ Partial Friend Class frmMain
       Profile.SkipLine() '* #Electrode 1 offset, measure station interval
       Do While Not Profile.AtEndOfStream
         FieldParts = Split(Profile.ReadLine, Chr(9))
-        ' A row with fewer than 9 tab fields ends the data block, and any lines after it are
+        ' A row with fewer than 10 tab fields ends the data block, and any lines after it are
         ' ignored.
-        If UBound(FieldParts) < 8 Then
+        If UBound(FieldParts) < 9 Then
           Exit Do
         End If
         Count = Count + 1
@@ -276,7 +276,7 @@ Partial Friend Class frmMain
 
       Do While Not Profile.AtEndOfStream
         FieldParts = Split(Profile.ReadLine, Chr(9))
-        If UBound(FieldParts) < 8 Then
+        If UBound(FieldParts) < 9 Then
           Exit Do
         End If
         GoodData = True
@@ -332,8 +332,8 @@ Partial Friend Class frmMain
       NumberOfElectrodes = 7
     End If
     Separation = False
-    ' A non-integer ratio adds one to the declared count. The point at Distance2 is written only
-    ' if some grid position exceeds Distance2.
+    ' A non-integer ratio adds one to the declared count: the point at Distance2, written after
+    ' the grid, which always ends before it.
     If Math.Round(StartDistance / Distance) <> (StartDistance / Distance) Then
       Separation = True
       Datafile.WriteLine(CStr(NumberOfElectrodes + 1))
@@ -349,6 +349,7 @@ Partial Friend Class frmMain
       End If
       Datafile.WriteLine("" & toDot(Y1) & ", 0.0")
     Next
+    If Separation = True Then Datafile.WriteLine("" & toDot(Distance2) & ", 0.0")
     ' Each borehole lists (max(Min1,Min2)-1)*BHDensity points. Their depths run from
     ' Distance/BHDensity down to MinCnt*Distance.
     If Min1 > Min2 Then
@@ -398,7 +399,7 @@ Partial Friend Class frmMain
 
       Do While Not Profile.AtEndOfStream
         FieldParts = Split(Profile.ReadLine, Chr(9))
-        If UBound(FieldParts) < 8 Then
+        If UBound(FieldParts) < 9 Then
           Exit Do
         End If
         GoodData = True
@@ -419,20 +420,20 @@ Partial Friend Class frmMain
           ' Depth counts back from Min1-1. With Min1 11, interval 2 and field 0 equal to 3, the
           ' depth is (11-1-3)*2 = 14.
           x5 = (Min1 - 1 - Val(FieldParts(0))) * Distance
-          Datafile.Write(Trim(Str(X1 + BHSpacing)) & Chr(9))
+          Datafile.Write(Trim(Str(X1)) & Chr(9))
           Datafile.Write(Trim(Str(x5)) & Chr(9))
 
           ' Depth counts forward from Min1. With field 1 equal to 13, the depth is (13-11)*2 = 4.
           x5 = (Val(FieldParts(1)) - Min1) * Distance
-          Datafile.Write(Trim(Str(X2 + BHSpacing)) & Chr(9))
+          Datafile.Write(Trim(Str(X2)) & Chr(9))
           Datafile.Write(Trim(Str(x5)) & Chr(9))
 
           x5 = (Min1 - 1 - Val(FieldParts(2))) * Distance
-          Datafile.Write(Trim(Str(X1 + BHSpacing)) & Chr(9))
+          Datafile.Write(Trim(Str(X1)) & Chr(9))
           Datafile.Write(Trim(Str(x5)) & Chr(9))
 
           x5 = (Val(FieldParts(3)) - Min1) * Distance
-          Datafile.Write(Trim(Str(X2 + BHSpacing)) & Chr(9))
+          Datafile.Write(Trim(Str(X2)) & Chr(9))
           Datafile.Write(Trim(Str(x5)) & Chr(9))
 
           ' Str always writes a period as the decimal separator, whatever the locale. The value in
@@ -468,6 +469,8 @@ EndSub:
     Exit Function
 DErr:
     extract = Nothing
+    If Not Profile Is Nothing Then Profile.Close()
+    If Not Datafile Is Nothing Then Datafile.Close()
     Profile = Nothing
     Datafile = Nothing
     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -56,17 +56,21 @@ Public Class ExportTests
     <Fact>
     Public Sub SurferWritesSpRpAndVesFilesAndListsThem()
         Sp("S1", "0|0|12.5|0.1", "0|5| 13 |0.2|extra")
+        Sp("S2", "0|0|1|0.1")
+        Directory.CreateDirectory(Folder & "/S2.srf.dat")
         WriteFile(Folder & "/R1.rp", "TYPE:|RP", "LOCALITY:|Hill", "-", "-", "-", "-", "-", "-", "-", "IP:|0.1|0.2", "", "header", "0|0|100|200|1|50|0.5|5|0.1|6|0.2|x")
         Ves("V1", "WS")
+        ' an output that cannot be opened for writing ends that file only
+        Expect(Click("OK", "File format error: " & Folder & "/S2.sp"))
         Expect(Click("Ok"))
-        Export({"S1", "R1", "V1"}, Sub(Main) Press(Main, "btnSurfer"))
+        Export({"S1", "S2", "R1", "V1"}, Sub(Main) Press(Main, "btnSurfer"))
         Assert.Equal({"Profile" & vbTab & "Station" & vbTab & "Voltage" & vbTab & "St-dev", "0" & vbTab & "0" & vbTab & "12.5" & vbTab & "0.1", "0" & vbTab & "5" & vbTab & "13" & vbTab & "0.2"}, Lines("S1.srf.dat"))
         Assert.Equal({"Profile|Station|Current|Voltage|SP|AppRes|St-dev|IP1|IP1-dev|IP2|IP2-dev", "0|0|100|200|1|50|0.5|5|0.1|6|0.2|"}, Lines("R1.srf.dat").Select(Function(l) l.Replace(vbTab, "|")))
         Assert.Equal("Profile|Station|C1|C2|P1|P2|Current|Voltage|SP|AppRes|St-dev|IP1|IP1-dev|IP2|IP2-dev", Lines("V1.srf.dat")(0).Replace(vbTab, "|"))
         Assert.Equal("0|10|-3|3|-1|1|100|50|0|55|1|9|1|10|1|", Lines("V1.srf.dat")(3).Replace(vbTab, "|"))
         Assert.Equal(4, Lines("V1.srf.dat").Length)
         For Each Written As String In {"S1.srf.dat", "R1.srf.dat", "V1.srf.dat", "Done."}
-            Assert.Contains(Written, Said(0))
+            Assert.Contains(Written, Said(1))
         Next
     End Sub
 
@@ -104,30 +108,41 @@ Public Class ExportTests
     <Fact>
     Public Sub Res2DInvWritesUDSAsGeneralArray()
         WriteFile(Folder & "/U1.uds", "TYPE:|UDS", "LOCALITY:|Valley", "-", "-", "-", "PROFILE:|3", "START:|5", "PROF:|20", "-", "LENGTH:|40", "DIST:|2", "-", "-", "IP:|0", "", "header",
-                  "0|1|2|3|GEN|100|200|0|50|1", "4|5|6|7|GEN|100|200|0|-70|1")
+                  "0|1|2|3|GEN|100|200|0|50|1", "4|5|6|7|GEN|100|200|0|-70|1", "8|9|10|11|GEN|100|200|0|60", "0|1|2|3|GEN|100|200|0|70|1")
+        WriteFile(Folder & "/U2.uds", "TYPE:|UDS", "LOCALITY:|Valley", "-", "-", "-", "PROFILE:|4", "START:|0", "PROF:|21", "-", "LENGTH:|30", "DIST:|3", "-", "-", "IP:|0", "", "header",
+                  "0|1|2|3|GEN|100|200|0|60|1")
         Expect(Filter(Nothing))
-        Expect(Click("OK", "Exported 1 points"))
-        Export({"U1"}, Sub(Main) ClickMenu(Main, "Data", "Export", "Res2DInv / Res3DInv"))
-        Assert.Equal({"Valley, Profile #3", "2.0", "11", "0", "Type of measurement (0=app. resistivity,1=resistance)", "0", "1", "2", "0", "4|5|20|7|20|9|20|11|20|50", "0", "0", "0", "0", "0"}, Lines("U1.dat").Select(Function(l) l.Replace(vbTab, "|")))
+        Expect(Click("OK", "Exported 2 points"))
+        Export({"U1", "U2"}, Sub(Main) ClickMenu(Main, "Data", "Export", "Res2DInv / Res3DInv"))
+        ' the header has the smallest spacing, each file's positions its own
+        Assert.Equal({"Valley, Profile #3", "2.0", "11", "0", "Type of measurement (0=app. resistivity,1=resistance)", "0", "2", "2", "0", "4|5|20|7|20|9|20|11|20|50", "4|0|21|3|21|6|21|9|21|60", "0", "0", "0", "0", "0"}, Lines("U1.dat").Select(Function(l) l.Replace(vbTab, "|")))
     End Sub
 
     <Fact>
     Public Sub Res2DInvWritesBHSWithBoreholeElectrodes()
-        WriteFile(Folder & "/B1.bhs", "TYPE:|BHS", "LOCALITY:|Well", "-", "-", "-", "PROFILE:|4", "BHSPACING:|0", "-", "-", "MIN1:|5", "MIN2:|5", "START:|4", "DIST:|1", "DIP:|0", "IP:|0", "", "header",
-                  "0|1|2|3|DD|100|200|0|50|1")
-        Expect(Filter(Sub(f) SetText(f, "txtBHDensity", "1")))
-        Expect(Click("OK", "Exported 1 points"))
-        Export({"B1"}, Sub(Main) Press(Main, "btnRes2DInv"))
+        For Each Name As String In {"B1", "B2"}
+            WriteFile(Folder & "/" & Name & ".bhs", "TYPE:|BHS", "LOCALITY:|Well", "-", "-", "-", "PROFILE:|4", "BHSPACING:|" & If(Name = "B1", "1", "0"), "-", "-", "MIN1:|5", "MIN2:|5", "START:|" & If(Name = "B1", "4", "4.5"), "DIST:|1", "DIP:|0", "IP:|0", "", "header",
+                      "0|1|2|3|DD|100|200|0|50|1")
+            Expect(Filter(Sub(f) SetText(f, "txtBHDensity", "1")))
+            Expect(Click("OK", "Exported 1 points"))
+        Next
+        Export({"B1"}, Sub(Main)
+                           Press(Main, "btnRes2DInv")
+                           SelectFiles(Main, "B2")
+                           Press(Main, "btnRes2DInv")
+                       End Sub)
         Dim Written As String() = Lines("B1.dat")
         Assert.Equal({"Well, Profile #4", "1.0", "12", "1", "2", "0", "Surface electrodes", "7"}, Written.Take(8))
-        Assert.Equal({"Borehole 1 electrodes", "4", "0.0, 1.0"}, Written.Skip(15).Take(3))
-        Assert.Equal({"Borehole 2 electrodes", "4", "4.0, 1.0"}, Written.Skip(21).Take(3))
-        Assert.Equal({"Measured data", "4|0|4|4|-4|0|2|4|-2|50", "0"}, Written.Skip(27).Take(3).Select(Function(l) l.Replace(vbTab, "|")))
+        Assert.Equal({"Borehole 1 electrodes", "4", "1.0, 1.0"}, Written.Skip(15).Take(3))
+        Assert.Equal({"Borehole 2 electrodes", "4", "6.0, 1.0"}, Written.Skip(21).Take(3))
+        Assert.Equal({"Measured data", "4|1|4|6|-4|1|2|6|-2|50", "0"}, Written.Skip(27).Take(3).Select(Function(l) l.Replace(vbTab, "|")))
+        ' 4.5 m between the holes: one surface electrode more, after the others
+        Assert.Equal({"8", "5.0, 0.0", "6.5, 0.0", "Borehole 1 electrodes"}, Lines("B2.dat").Skip(7).Where(Function(l, i) i = 0 Or i > 6).Take(4))
     End Sub
 
     <Fact>
     Public Sub Res2DInvWritesBSSAndClampsTheElectrodeDensity()
-        WriteFile(Folder & "/C1.bss", "TYPE:|BSS", "LOCALITY:|Pit", "-", "-", "-", "PROFILE:|2", "OFFSET:|0", "-", "-", "ELECTRODES:|5", "BHDIST:|4", "DIST:|1", "-", "IP:|0", "", "header",
+        WriteFile(Folder & "/C1.bss", "TYPE:|BSS", "LOCALITY:|Pit", "-", "-", "-", "PROFILE:|2", "OFFSET:|2", "-", "-", "ELECTRODES:|5", "BHDIST:|4", "DIST:|1", "-", "IP:|0", "", "header",
                   "0|1|2|3|DD|100|200|0|50|1", "0|1|2|3|DD|100|200|0|50|9")
         Expect(Filter(Sub(f)
                           SetText(f, "txtBHDensity", "20")
@@ -139,7 +154,8 @@ Public Class ExportTests
         ' density 20 counts as 10: (4 + 2) * 10 + 1 surface and (5 - 1) * 10 borehole electrodes
         Assert.Equal({"Pit, Profile #2", "1.0", "12", "1", "2", "0", "Surface electrodes", "61", "-1.0, 0.0"}, Written.Take(9))
         Assert.Equal({"Borehole 1 electrodes", "40"}, Written.Skip(69).Take(2))
-        Assert.Equal({"Measured data", "4|0|4|-3|0|0|2|-1|0|50", "0"}, Written.Skip(153).Take(3).Select(Function(l) l.Replace(vbTab, "|")))
+        ' the hole is at the offset, both potential electrodes are shifted by it
+        Assert.Equal({"Measured data", "4|2|4|-1|0|2|2|1|0|50", "0"}, Written.Skip(153).Take(3).Select(Function(l) l.Replace(vbTab, "|")))
     End Sub
 
     Private Sub Dm3(ByVal Name As String)
@@ -211,7 +227,8 @@ Public Class ExportTests
     Public Sub FilesWithTheSameIpWindowsAreMergedWithIpOthersWithout()
         Dm2("L1", "0.1|0.2|0", DmRows(0))
         Dm2("L2", "0.1|0.2|0", DmRows(1))
-        Dm2("L3", "0.1|0.3|0", DmRows(1))
+        File.WriteAllText(Folder & "/L2.2dm", File.ReadAllText(Folder & "/L2.2dm").Replace("DIST:" & vbTab & "2", "DIST:" & vbTab & "4"))
+        Dm2("L3", "0.3", DmRows(1))
         Expect(Filter(Sub(f)
                           Assert.Equal(3, Find(Of ComboBox)(f, "cboIPWindow").Items.Count)
                           Find(Of ComboBox)(f, "cboIPWindow").SelectedIndex = 1
@@ -225,7 +242,7 @@ Public Class ExportTests
         Expect(Click("OK", "Exported 2 points"))
         Export({"L1", "L2"}, Sub(Main)
                                  Press(Main, "btnRes2DInv")
-                                 Assert.Equal({"2", "0", "1", "Chargeability", "msec", ".02", ".1", "12|2|2|50.5| 50", "14|2|2|60| 70", "0"}, Lines("L1.dat").Skip(3).Take(10).Select(Function(l) l.Replace(vbTab, "|")))
+                                 Assert.Equal({"2", "0", "1", "Chargeability", "msec", ".02", ".1", "12|2|2|50.5| 50", "18|4|2|60| 70", "0"}, Lines("L1.dat").Skip(3).Take(10).Select(Function(l) l.Replace(vbTab, "|")))
                                  SelectFiles(Main, "L1", "L3")
                                  Press(Main, "btnRes2DInv")
                              End Sub)

@@ -40,6 +40,9 @@ Public Class MainWindowTests
         Dim Data As String = Group()
         File.Delete(Home & "/ARES.xml")
         If Directory.Exists(Home & "/Methods") Then Directory.Delete(Home & "/Methods", True)
+        Expect(Click("Cancel"))
+        Run(Sub(Main) Assert.Equal(0, Find(Of TreeView)(Main, "TreFolder2").Nodes.Count))
+        Assert.DoesNotContain("<folder>", Settings())
         Expect(ChooseFolder(Data))
         Run(Sub(Main)
                 Dim Tree As TreeView = Find(Of TreeView)(Main, "TreFolder2")
@@ -57,7 +60,7 @@ Public Class MainWindowTests
     Public Sub GroupThatNoLongerExistsIsDroppedFromSettingsAndTree()
         Dim Data As String = Group()
         Seed(Data & "/gone")
-        Dim x As String = Settings().Replace("</DATA_FOLDERS>", "<folder><name>Kept</name><value>" & Data & "</value></folder></DATA_FOLDERS>")
+        Dim x As String = Settings().Replace("</DATA_FOLDERS>", "<folder><name>Kept</name><value>" & Data & "</value></folder><folder><name>Empty</name><value /></folder></DATA_FOLDERS>")
         File.WriteAllText(Home & "/ARES.xml", x)
         Run(Sub(Main)
                 Dim Tree As TreeView = Find(Of TreeView)(Main, "TreFolder2")
@@ -66,6 +69,7 @@ Public Class MainWindowTests
                 Assert.Equal("B", Tree.SelectedNode.Text)
             End Sub)
         Assert.DoesNotContain("/gone", Settings())
+        Assert.DoesNotContain("Empty", Settings())
     End Sub
 
     <Fact>
