@@ -4,13 +4,13 @@ Partial Friend Class frmMain
 	Inherits System.Windows.Forms.Form
 	Public WithEvents mnuMethod As System.Windows.Forms.MenuItem
 	Public WithEvents mnuMSetDownload As System.Windows.Forms.MenuItem
-	Public WithEvents mnuOdd2 As System.Windows.Forms.MenuItem
+	Public WithEvents mnuMethodSep1 As System.Windows.Forms.MenuItem
 	Public WithEvents mnuNewVESSet As System.Windows.Forms.MenuItem
 	Public WithEvents mnuNewMCSet As System.Windows.Forms.MenuItem
 	Public WithEvents mnuOpenMSet As System.Windows.Forms.MenuItem
 	Public WithEvents mnuData As System.Windows.Forms.MenuItem
 	Public WithEvents mnuDataDownload As System.Windows.Forms.MenuItem
-	Public WithEvents oddD1 As System.Windows.Forms.MenuItem
+	Public WithEvents mnuDataSep1 As System.Windows.Forms.MenuItem
 	Public WithEvents mnuDataView As System.Windows.Forms.MenuItem
 	Public WithEvents mnuDataExport As System.Windows.Forms.MenuItem
 	Public WithEvents mnuExportSurfer As System.Windows.Forms.MenuItem
@@ -40,6 +40,6 @@ Partial Friend Class frmMain
 	Public WithEvents prbPatch As System.Windows.Forms.ProgressBar
 	Friend WithEvents lblPatch As System.Windows.Forms.Label
 	Friend WithEvents btnPatch As System.Windows.Forms.Button
-	Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+	Friend WithEvents mnuNewMC3DSet As System.Windows.Forms.MenuItem
 	Public WithEvents btnIx1D As System.Windows.Forms.Button
 End Class

@@ -39,21 +39,21 @@ Partial Class frmMain
         Me.mnuProject = New System.Windows.Forms.MenuItem
         Me.mnuFolderNew = New System.Windows.Forms.MenuItem
         Me.mnuSubFolderNew = New System.Windows.Forms.MenuItem
-        Me.mnuOdd4 = New System.Windows.Forms.MenuItem
+        Me.mnuProjectSep1 = New System.Windows.Forms.MenuItem
         Me.mnuFolderRename = New System.Windows.Forms.MenuItem
         Me.mnuFolderDelete = New System.Windows.Forms.MenuItem
-        Me.mnuOdd5 = New System.Windows.Forms.MenuItem
+        Me.mnuProjectSep2 = New System.Windows.Forms.MenuItem
         Me.mnuExit = New System.Windows.Forms.MenuItem
         Me.mnuMethod = New System.Windows.Forms.MenuItem
         Me.mnuMSetDownload = New System.Windows.Forms.MenuItem
-        Me.mnuOdd2 = New System.Windows.Forms.MenuItem
+        Me.mnuMethodSep1 = New System.Windows.Forms.MenuItem
         Me.mnuNewVESSet = New System.Windows.Forms.MenuItem
         Me.mnuNewMCSet = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
+        Me.mnuNewMC3DSet = New System.Windows.Forms.MenuItem
         Me.mnuOpenMSet = New System.Windows.Forms.MenuItem
         Me.mnuData = New System.Windows.Forms.MenuItem
         Me.mnuDataDownload = New System.Windows.Forms.MenuItem
-        Me.oddD1 = New System.Windows.Forms.MenuItem
+        Me.mnuDataSep1 = New System.Windows.Forms.MenuItem
         Me.mnuDataView = New System.Windows.Forms.MenuItem
         Me.mnuDataExport = New System.Windows.Forms.MenuItem
         Me.mnuExportSurfer = New System.Windows.Forms.MenuItem
@@ -392,7 +392,7 @@ Partial Class frmMain
         'mnuProject
         '
         Me.mnuProject.Index = 0
-        Me.mnuProject.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFolderNew, Me.mnuSubFolderNew, Me.mnuOdd4, Me.mnuFolderRename, Me.mnuFolderDelete, Me.mnuOdd5, Me.mnuExit})
+        Me.mnuProject.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuFolderNew, Me.mnuSubFolderNew, Me.mnuProjectSep1, Me.mnuFolderRename, Me.mnuFolderDelete, Me.mnuProjectSep2, Me.mnuExit})
         Me.mnuProject.Text = "&Project"
         '
         'mnuFolderNew
@@ -407,10 +407,10 @@ Partial Class frmMain
         Me.mnuSubFolderNew.Shortcut = System.Windows.Forms.Shortcut.CtrlP
         Me.mnuSubFolderNew.Text = "New &Project"
         '
-        'mnuOdd4
+        'mnuProjectSep1
         '
-        Me.mnuOdd4.Index = 2
-        Me.mnuOdd4.Text = "-"
+        Me.mnuProjectSep1.Index = 2
+        Me.mnuProjectSep1.Text = "-"
         '
         'mnuFolderRename
         '
@@ -422,10 +422,10 @@ Partial Class frmMain
         Me.mnuFolderDelete.Index = 4
         Me.mnuFolderDelete.Text = "&Delete"
         '
-        'mnuOdd5
+        'mnuProjectSep2
         '
-        Me.mnuOdd5.Index = 5
-        Me.mnuOdd5.Text = "-"
+        Me.mnuProjectSep2.Index = 5
+        Me.mnuProjectSep2.Text = "-"
         '
         'mnuExit
         '
@@ -435,7 +435,7 @@ Partial Class frmMain
         'mnuMethod
         '
         Me.mnuMethod.Index = 1
-        Me.mnuMethod.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuMSetDownload, Me.mnuOdd2, Me.mnuNewVESSet, Me.mnuNewMCSet, Me.MenuItem2, Me.mnuOpenMSet})
+        Me.mnuMethod.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuMSetDownload, Me.mnuMethodSep1, Me.mnuNewVESSet, Me.mnuNewMCSet, Me.mnuNewMC3DSet, Me.mnuOpenMSet})
         Me.mnuMethod.Text = "&Sets"
         '
         'mnuMSetDownload
@@ -444,10 +444,10 @@ Partial Class frmMain
         Me.mnuMSetDownload.Shortcut = System.Windows.Forms.Shortcut.CtrlS
         Me.mnuMSetDownload.Text = "&Install / Uninstall set"
         '
-        'mnuOdd2
+        'mnuMethodSep1
         '
-        Me.mnuOdd2.Index = 1
-        Me.mnuOdd2.Text = "-"
+        Me.mnuMethodSep1.Index = 1
+        Me.mnuMethodSep1.Text = "-"
         '
         'mnuNewVESSet
         '
@@ -459,10 +459,10 @@ Partial Class frmMain
         Me.mnuNewMCSet.Index = 3
         Me.mnuNewMCSet.Text = "New &MC-set"
         '
-        'MenuItem2
+        'mnuNewMC3DSet
         '
-        Me.MenuItem2.Index = 4
-        Me.MenuItem2.Text = "New M&C3D-set"
+        Me.mnuNewMC3DSet.Index = 4
+        Me.mnuNewMC3DSet.Text = "New M&C3D-set"
         '
         'mnuOpenMSet
         '
@@ -472,7 +472,7 @@ Partial Class frmMain
         'mnuData
         '
         Me.mnuData.Index = 2
-        Me.mnuData.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuDataDownload, Me.oddD1, Me.mnuDataView, Me.mnuDataExport, Me.mnuDataDelete})
+        Me.mnuData.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuDataDownload, Me.mnuDataSep1, Me.mnuDataView, Me.mnuDataExport, Me.mnuDataDelete})
         Me.mnuData.Text = "&Data"
         '
         'mnuDataDownload
@@ -481,10 +481,10 @@ Partial Class frmMain
         Me.mnuDataDownload.Shortcut = System.Windows.Forms.Shortcut.CtrlD
         Me.mnuDataDownload.Text = "&Download"
         '
-        'oddD1
+        'mnuDataSep1
         '
-        Me.oddD1.Index = 1
-        Me.oddD1.Text = "-"
+        Me.mnuDataSep1.Index = 1
+        Me.mnuDataSep1.Text = "-"
         '
         'mnuDataView
         '

@@ -269,7 +269,7 @@ Expected_Error:
 
     End Sub
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+    Private Sub mnuNewMC3DSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuNewMC3DSet.Click
         Call NewSet("m3s")
     End Sub
 

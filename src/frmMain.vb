@@ -10,10 +10,10 @@ Partial Friend Class frmMain
 	Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
 	Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
 	Public WithEvents mnuExit As System.Windows.Forms.MenuItem
-	Public WithEvents mnuOdd5 As System.Windows.Forms.MenuItem
+	Public WithEvents mnuProjectSep2 As System.Windows.Forms.MenuItem
 	Public WithEvents mnuFolderDelete As System.Windows.Forms.MenuItem
 	Public WithEvents mnuFolderRename As System.Windows.Forms.MenuItem
-	Public WithEvents mnuOdd4 As System.Windows.Forms.MenuItem
+	Public WithEvents mnuProjectSep1 As System.Windows.Forms.MenuItem
 	Public WithEvents mnuSubFolderNew As System.Windows.Forms.MenuItem
 	Public WithEvents mnuFolderNew As System.Windows.Forms.MenuItem
 	Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
