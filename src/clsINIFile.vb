@@ -207,7 +207,6 @@ Friend Class clsINIFile
         Dim xmldoc As System.Xml.XmlDocument
         Dim root As System.Xml.XmlNode
         Dim xmlReader As System.Xml.XmlTextReader
-        Dim xmlwriter As System.Xml.XmlTextWriter
 
         Validate(xmlFilePath)
 
@@ -257,11 +256,11 @@ Friend Class clsINIFile
 
         Node.AppendChild(nodeq)
 
-        Dim xmlx As New System.Xml.XmlTextWriter(xmlFilePath, System.Text.Encoding.UTF8)
-        xmlx.Formatting = System.Xml.Formatting.Indented
-        xmlx.Indentation = 2
-        xmldoc.Save(xmlx)
-        xmlx.Close()
+        Dim xmlwriter As New System.Xml.XmlTextWriter(xmlFilePath, System.Text.Encoding.UTF8)
+        xmlwriter.Formatting = System.Xml.Formatting.Indented
+        xmlwriter.Indentation = 2
+        xmldoc.Save(xmlwriter)
+        xmlwriter.Close()
         Return True
     End Function
 

@@ -124,7 +124,6 @@ Partial Friend Class frmMain
     Private Sub UpdateFolderList()
         Dim i As Short
         Dim li As Short
-        Dim FolderList(100) As String
         Dim FList As System.Collections.ArrayList
         Dim fS As Scripting.FileSystemObject
         Dim oFolder As Scripting.Folder

@@ -5,30 +5,25 @@ Partial Friend Class frmMain
 	
 	Private Function ExportVES2IPI2Win(ByRef FileName As String) As Boolean
         Dim SaveCancel As DialogResult = DialogResult.OK
-		Dim k, CompNo As Short
+		Dim CompNo As Short
         Dim ProfileNo As Short = 0
-        Dim NoOFComp, NoOfElectrode As Short
+        Dim NoOFComp As Short
 		Dim Array_Renamed As Short
-		Dim AlphaNumber As String
 		Dim Width As Single
-		Dim X1, X2, X3, X4 As Single
-		Dim Y1, Y2, Y3, Y4 As Single
-		Dim ProfileX, ProfileY As Single
+		Dim X1, X2 As Single
+		Dim Y1, Y2 As Single
 		Dim ProfileXOld As Single
 		Dim ProfileYOld As Single
         Dim tStream, txtS As Scripting.TextStream
         Dim SaveDialog1 As New SaveFileDialog
-		Dim SFileName, sPath, SName As String
+		Dim SFileName, SName As String
 		Dim Line_Renamed As String
 		Dim sLine() As String
 		Dim SP_stationName As String
 		Dim SP_profileName As String
 		Dim SP_arrayName As String
 		
-		Dim Direction As String
 		Dim FileNameS As String
-		Dim SurveyName As String
-        Dim StatusNumber As Short
 		FileNameS = FileName
 		Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
 		FSys = New Scripting.FileSystemObject
@@ -180,7 +175,7 @@ Close_File:
 	End Function
 	
 	Private Sub btnRes2DInv_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnRes2DInv.Click, btnRes3DInv.Click
-		Dim NoOfItemSelected, file_no As Short
+		Dim NoOfItemSelected As Short
 		Dim FilesName() As String
 		Dim FType, MFFile As String
         Dim i As Short

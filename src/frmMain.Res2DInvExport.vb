@@ -7,14 +7,6 @@ Partial Friend Class frmMain
 	
     Private Function ExportToRes2DInv(ByRef FileNames() As String)
         Dim x As String
-        Dim ds As Single
-        Dim TheDipoleLenght As Single              'µm
-        Dim TheCurrent As Single                   'mA
-        Dim TheVoltage As Single                   'mV
-        Dim dpi As Single
-        Dim dpv As Single
-        Dim dpr As Single
-        Dim dpra As Single
         Dim dpw As Single
         Dim rhomin As Single
         Dim rhomax As Single
@@ -25,31 +17,22 @@ Partial Friend Class frmMain
         Dim j As Short
         Dim k As Integer
         Dim frm As frmDataFilter
-        Dim ds_ As Single
         Dim ts As Scripting.TextStream
         Dim dsf As Scripting.TextStream
-        Dim dipolespacing0, dipolespacing, dv_mV, di_mA As Single
+        Dim dv_mV, di_mA As Single
         Dim AppRes As String
-        Dim TheLineOrder As Integer
         Dim Line() As String
         Dim linedepth As Single
         Dim DatafileDistperAppMeter, DatafileLength As Single
-        Dim DatafileTopography, DatafileDist As Single
+        Dim DatafileDist As Single
         Dim AprRes, zm As Single
         Dim ChargeNumber(9) As Single
-        Dim IPOK As Boolean
         Dim IPWindowN As Short
-        Dim IPdepth, IPTotalTime As Single
+        Dim IPTotalTime As Single
         Dim IPmin, IPmax, IPerror As Single
         Dim msg1 As String
         Dim strHeader As String
         Dim LineNumber As Single
-        Dim str1, str2 As String
-        Dim itemp, jtemp, ktemp As Short, temp As String
-        Dim TKNT As Short
-        Dim FileNames2() As String
-        Dim FileItems() As String
-        Dim jj, kk, mm As Short
         frm = New frmDataFilter
 
 

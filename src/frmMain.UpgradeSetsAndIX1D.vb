@@ -1,4 +1,3 @@
-Imports ARES.INI
 Imports Microsoft.VisualBasic.Compatibility
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form
