@@ -563,23 +563,23 @@ ErrorHandler:
 
         Select Case MethodID
             Case "WA"
-                GetRes2DInvMethodID = 1
+                GetRes2DInvMethodID = eRes2DMethodID.ermWA
             Case "WB"
-                GetRes2DInvMethodID = 4
+                GetRes2DInvMethodID = eRes2DMethodID.ermWB
             Case "WG"
-                GetRes2DInvMethodID = 5
+                GetRes2DInvMethodID = eRes2DMethodID.ermWG
             Case "WS"
-                GetRes2DInvMethodID = 7
+                GetRes2DInvMethodID = eRes2DMethodID.ermWS
             Case "DD"
-                GetRes2DInvMethodID = 3
+                GetRes2DInvMethodID = eRes2DMethodID.ermDD
             Case "EDD"
-                GetRes2DInvMethodID = 8
+                GetRes2DInvMethodID = eRes2DMethodID.ermEDD
             Case "PD"
-                GetRes2DInvMethodID = 6
+                GetRes2DInvMethodID = eRes2DMethodID.ermPD
             Case "PP"
-                GetRes2DInvMethodID = 2
+                GetRes2DInvMethodID = eRes2DMethodID.ermPP
             Case "GEN"
-                GetRes2DInvMethodID = 11
+                GetRes2DInvMethodID = eRes2DMethodID.ermGEN
             Case Else
                 GetRes2DInvMethodID = 0
 
