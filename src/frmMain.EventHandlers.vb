@@ -16,7 +16,7 @@ Partial Friend Class frmMain
         ' Any failing step here is skipped and loading continues.
         On Error Resume Next
         Dim port As Short
-        Dim que As Short
+        Dim i As Short
         Dim ff As Scripting.FileSystemObject
         Dim tmp As System.Collections.ArrayList
         Dim tmp1() As String
@@ -45,9 +45,9 @@ Partial Friend Class frmMain
         Next tmp1
         ' Menu items 0 to 9 stand for ports by index. A stored port outside that range leaves none
         ' checked.
-        For que = 0 To 9
-            mnuComPort.MenuItems(que).Checked = (que = port)
-        Next que
+        For i = 0 To 9
+            mnuComPort.MenuItems(i).Checked = (i = port)
+        Next i
 
         'Short alignment of content in lstFiles2
         lstFiles2.FullRowSelect = True
@@ -201,8 +201,8 @@ READ_FOLDER:
         Dim item As System.Windows.Forms.ListViewItem
         Dim typ As String
         Dim nam As String
-        Dim fininp As Boolean
-        Dim but As Boolean = False
+        Dim isSurveyFile As Boolean
+        Dim hasFiles As Boolean = False
 
         ' Empty listview and fill with data from selected Project
         lstFiles2.Items.Clear()
@@ -217,9 +217,9 @@ READ_FOLDER:
                 ' gives "2DM" and the display name "Line1".
                 k = InStrRev(fF.Name, ".")
                 typ = UCase(Trim(Mid(fF.Name, k + 1)))
-                fininp = (typ = "SP") Or (typ = "RP") Or (typ = "VES")
-                fininp = fininp Or (typ = "2DM") Or (typ = "3DM") Or (typ = "BHS") Or (typ = "BSS") Or (typ = "UDS")
-                If fininp Then
+                isSurveyFile = (typ = "SP") Or (typ = "RP") Or (typ = "VES")
+                isSurveyFile = isSurveyFile Or (typ = "2DM") Or (typ = "3DM") Or (typ = "BHS") Or (typ = "BSS") Or (typ = "UDS")
+                If isSurveyFile Then
                     k = InStrRev(fF.Name, "\")
                     nam = Mid(fF.Name, k + 1)
                     k = InStrRev(nam, ".")
@@ -286,14 +286,14 @@ READ_FOLDER:
 
         ' Nothing is selected right after a refill, so every button follows only whether the list
         ' is empty. The selection handler then narrows them by type.
-        but = (lstFiles2.Items.Count > 0)
-        btnOpen.Enabled = but
-        btnSurfer.Enabled = but
-        btnIPI2Win.Enabled = but
-        btnIx1D.Enabled = but
-        btnRes2DInv.Enabled = but
-        btnRes3DInv.Enabled = but
-        btnDelete.Enabled = but
+        hasFiles = (lstFiles2.Items.Count > 0)
+        btnOpen.Enabled = hasFiles
+        btnSurfer.Enabled = hasFiles
+        btnIPI2Win.Enabled = hasFiles
+        btnIx1D.Enabled = hasFiles
+        btnRes2DInv.Enabled = hasFiles
+        btnRes3DInv.Enabled = hasFiles
+        btnDelete.Enabled = hasFiles
     End Sub
 #End Region
 #Region "Handles mnuData"
@@ -420,13 +420,13 @@ ErrHandler:
 #End Region
 #Region "Handles mnuComPort"
     Public Sub mnuCOM_Click(sender As Object, e As System.EventArgs) Handles _mnuCOM_0.Click, _mnuCOM_1.Click, _mnuCOM_2.Click, _mnuCOM_3.Click, _mnuCOM_4.Click, _mnuCOM_5.Click, _mnuCOM_6.Click, _mnuCOM_7.Click, _mnuCOM_8.Click, _mnuCOM_9.Click
-        Dim que As Short
+        Dim i As Short
         Dim tmp1() As String
         ' Only the clicked item is checked. Its index is the port, 0 for Auto, and replaces the
         ' stored one.
-        For que = 0 To 9
-            mnuComPort.MenuItems(que).Checked = (mnuComPort.MenuItems(que) Is sender)
-        Next que
+        For i = 0 To 9
+            mnuComPort.MenuItems(i).Checked = (mnuComPort.MenuItems(i) Is sender)
+        Next i
         For Each tmp1 In INIFile.GetKeys("SETTING")
             If tmp1(0) = "Communication_port" Then
                 INIFile.DeleteKey("SETTING", tmp1(0), tmp1(1))

@@ -240,14 +240,14 @@ Partial Friend Class frmMain
 				GoodValue = GoodValue And VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(s(4))))
 				GoodValue = GoodValue And Val(s(5)) >= ii
 				GoodValue = GoodValue And Val(s(6)) >= iv
-				Dim ResSim As Single = Val(s(8))
-				GoodValue = GoodValue And ResSim >= ir And ResSim <= ie
+				Dim Rho As Single = Val(s(8))
+				GoodValue = GoodValue And Rho >= ir And Rho <= ie
 				GoodValue = GoodValue And Val(s(9)) <= ire
 				If f.cboIPWindow.SelectedIndex > 0 Then
 					' IP window n has its value in column 8+2n and its error in column 9+2n, so
 					' window 1 uses columns 10 and 11.
-					Dim ipSim As Single = Val(s(8 + 2 * f.cboIPWindow.SelectedIndex))
-					GoodValue = GoodValue And ipSim >= ip And ipSim <= ipx
+					Dim IPValue As Single = Val(s(8 + 2 * f.cboIPWindow.SelectedIndex))
+					GoodValue = GoodValue And IPValue >= ip And IPValue <= ipx
 					GoodValue = GoodValue And Val(s(9 + 2 * f.cboIPWindow.SelectedIndex)) <= ipe
 				End If
 				If GoodValue Then iDataCount = iDataCount + 1
@@ -316,12 +316,12 @@ Partial Friend Class frmMain
 				GoodValue = GoodValue And VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) = GetRes2DInvMethodID(UCase(Trim(s(4))))
 				GoodValue = GoodValue And Val(s(5)) >= ii
 				GoodValue = GoodValue And Val(s(6)) >= iv
-				Dim ResSim As Single = Val(s(8))
-				GoodValue = GoodValue And ResSim >= ir And ResSim <= ie
+				Dim Rho As Single = Val(s(8))
+				GoodValue = GoodValue And Rho >= ir And Rho <= ie
 				GoodValue = GoodValue And Val(s(9)) <= ire
 				If f.cboIPWindow.SelectedIndex > 0 Then
-					Dim ipSim As Single = Val(s(8 + 2 * f.cboIPWindow.SelectedIndex))
-					GoodValue = GoodValue And ipSim >= ip And ipSim <= ipx
+					Dim IPValue As Single = Val(s(8 + 2 * f.cboIPWindow.SelectedIndex))
+					GoodValue = GoodValue And IPValue >= ip And IPValue <= ipx
 					GoodValue = GoodValue And Val(s(9 + 2 * f.cboIPWindow.SelectedIndex)) <= ipe
 				End If
 				If GoodValue Then
