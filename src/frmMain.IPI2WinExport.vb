@@ -8,7 +8,7 @@ Partial Friend Class frmMain
 		Dim CompNo As Short
         Dim ProfileNo As Short = 0
         Dim NoOFComp As Short
-		Dim Array_Renamed As Short
+		Dim ArrayCode As Short
 		Dim Width As Single
 		Dim X1, X2 As Single
 		Dim Y1, Y2 As Single
@@ -17,7 +17,7 @@ Partial Friend Class frmMain
         Dim tStream, txtS As Scripting.TextStream
         Dim SaveDialog1 As New SaveFileDialog
 		Dim SFileName, SName As String
-		Dim Line_Renamed As String
+		Dim LineText As String
 		Dim sLine() As String
 		Dim SP_stationName As String
 		Dim SP_profileName As String
@@ -33,21 +33,21 @@ Partial Friend Class frmMain
             txtS = FSys.OpenTextFile(FileNameS, Scripting.IOMode.ForReading)
             On Error GoTo Close_File
             txtS.SkipLine()
-            Line_Renamed = txtS.ReadLine
-            sLine = Split(Line_Renamed, vbTab)
+            LineText = txtS.ReadLine
+            sLine = Split(LineText, vbTab)
             SP_stationName = sLine(1)           'Station
             txtS.SkipLine()
             txtS.SkipLine()
-            Line_Renamed = txtS.ReadLine
-            sLine = Split(Line_Renamed, vbTab)
+            LineText = txtS.ReadLine
+            sLine = Split(LineText, vbTab)
             SP_profileName = sLine(1)           'Profile
             txtS.SkipLine()
-            Line_Renamed = txtS.ReadLine
-            sLine = Split(Line_Renamed, vbTab)
+            LineText = txtS.ReadLine
+            sLine = Split(LineText, vbTab)
             SP_arrayName = sLine(1)   'Array
             txtS.SkipLine()
-            Line_Renamed = txtS.ReadLine
-            sLine = Split(Line_Renamed, vbTab)
+            LineText = txtS.ReadLine
+            sLine = Split(LineText, vbTab)
             ' The field count of this header line sets the number of passes, e.g. 4 fields give
             ' UBound 3, so passes 0 to 3 run.
             NoOFComp = UBound(sLine)
@@ -56,20 +56,20 @@ Partial Friend Class frmMain
             ' Codes not listed here end the export before any file is written, and the function
             ' returns False.
             Select Case Trim(SP_arrayName)
-                Case "WA" : Array_Renamed = 1
-                Case "WB" : Array_Renamed = 5
-                Case "WS" : Array_Renamed = 2
-                Case "DD" : Array_Renamed = 2
-                Case "PD" : Array_Renamed = 2
-                Case "RPD" : Array_Renamed = 2
-                Case "PP" : Array_Renamed = 3
+                Case "WA" : ArrayCode = 1
+                Case "WB" : ArrayCode = 5
+                Case "WS" : ArrayCode = 2
+                Case "DD" : ArrayCode = 2
+                Case "PD" : ArrayCode = 2
+                Case "RPD" : ArrayCode = 2
+                Case "PP" : ArrayCode = 3
                 Case Else : MsgBox("This array is not support by IPI2Win")
                     txtS.Close()
                     Exit Function
             End Select
             ' On IP passes the array code is written negated, e.g. WA becomes -1.
             If ProfileNo > 0 Then
-                Array_Renamed = -(Array_Renamed)
+                ArrayCode = -(ArrayCode)
             End If
             CompNo = 0
             ' Sentinel values, so the first data line always opens a new output file.
@@ -77,8 +77,8 @@ Partial Friend Class frmMain
             ProfileYOld = -1.0E+09
             tStream = Nothing
             While txtS.AtEndOfStream <> True
-                Line_Renamed = txtS.ReadLine
-                sLine = Split(Line_Renamed, vbTab)
+                LineText = txtS.ReadLine
+                sLine = Split(LineText, vbTab)
                 ' A new output file starts whenever X or Y differs from the previous line, so a
                 ' location's rows must be consecutive in the source.
                 If (ProfileXOld = CSng(Val(sLine(0)))) = False Or (ProfileYOld = CSng(Val(sLine(1)))) = False Then
@@ -123,7 +123,7 @@ Partial Friend Class frmMain
                     'Export to IPI2Win
                     tStream.WriteLine(SP_stationName & ", " & SP_profileName)   'Header
                     tStream.WriteLine("Profile:" & vbTab & sLine(0) & vbTab & "Station:" & vbTab & sLine(1))    'Profile & Station
-                    tStream.WriteLine(Trim(Str(Array_Renamed)))  'Array
+                    tStream.WriteLine(Trim(Str(ArrayCode)))  'Array
                     SName = Strings.Right(SFileName, Len(SFileName) - InStrRev(SFileName, "\"))
                     frmStatus.DefInstance.lstInfo.Items.Add(vbTab & "Exporting file: " & vbTab & SName)
                 End If
