@@ -340,21 +340,21 @@ SetCriteria:
 
         Call ts.WriteLine(toDot(DatafileDistperAppMeter))
         Select Case Compatibility.VB6.GetItemData(frm.cboMethod, frm.cboMethod.SelectedIndex)
-            Case 1
+            Case eRes2DMethodID.ermWA
                 Call ts.WriteLine(CStr(1))
-            Case 4
+            Case eRes2DMethodID.ermWB
                 Call ts.WriteLine(CStr(4))
-            Case 5
+            Case eRes2DMethodID.ermWG
                 Call ts.WriteLine(CStr(5))
-            Case 7
+            Case eRes2DMethodID.ermWS
                 Call ts.WriteLine(CStr(7))
-            Case 3
+            Case eRes2DMethodID.ermDD
                 Call ts.WriteLine(CStr(3))
-            Case 6
+            Case eRes2DMethodID.ermPD
                 Call ts.WriteLine(CStr(6))
-            Case 2
+            Case eRes2DMethodID.ermPP
                 Call ts.WriteLine(CStr(2))
-            Case 11
+            Case eRes2DMethodID.ermGEN
                 Call ts.WriteLine(CStr(11))
                 Call ts.WriteLine(CStr(0))
                 ' The general array type needs these extra header lines; the final 0 selects
@@ -367,7 +367,7 @@ SetCriteria:
         End Select
         Call ts.WriteLine(CStr(k))
         ' Writes 0 for standard arrays and 2 for the general array, ID 11.
-        Call ts.WriteLine(CStr(IIf(Compatibility.VB6.GetItemData(frm.cboMethod, frm.cboMethod.SelectedIndex) <> 11, 0, 2)))
+        Call ts.WriteLine(CStr(IIf(Compatibility.VB6.GetItemData(frm.cboMethod, frm.cboMethod.SelectedIndex) <> eRes2DMethodID.ermGEN, 0, 2)))
         ' 0 means no IP data. 1 is followed by the name, unit, start time and window width lines.
         If frm.cboIPWindow.SelectedIndex = 0 Then
             Call ts.WriteLine(CStr(0))

@@ -267,7 +267,7 @@ Partial Friend Class frmMain
 		DestFile.WriteLine(CStr(0))
 		DestFile.WriteLine(CStr(iDataCount))
 		' This writes 2 only for method ID 11; every other method writes 0.
-		DestFile.WriteLine(CStr(IIf(VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) <> 11, 0, 2)))
+		DestFile.WriteLine(CStr(IIf(VB6.GetItemData(f.cboMethod, f.cboMethod.SelectedIndex) <> eRes2DMethodID.ermGEN, 0, 2)))
 		
 		If f.cboIPWindow.SelectedIndex = 0 Then
 			DestFile.WriteLine(CStr(0))

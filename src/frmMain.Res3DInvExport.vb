@@ -271,21 +271,21 @@ Partial Friend Class frmMain
 		' The method ID is written as is. ID 11 adds the extra measurement-type lines, and any
 		' other unlisted ID aborts.
 		Select Case VB6.GetItemData(dialog.cboMethod, dialog.cboMethod.SelectedIndex)
-			Case 1 
+			Case eRes2DMethodID.ermWA 
 				outfile.WriteLine(1)
-			Case 4
+			Case eRes2DMethodID.ermWB
 				outfile.WriteLine(4)
-			Case 5
+			Case eRes2DMethodID.ermWG
 				outfile.WriteLine(5)
-			Case 7
+			Case eRes2DMethodID.ermWS
 				outfile.WriteLine(7)
-			Case 3
+			Case eRes2DMethodID.ermDD
 				outfile.WriteLine(3)
-			Case 6
+			Case eRes2DMethodID.ermPD
 				outfile.WriteLine(6)
-			Case 2
+			Case eRes2DMethodID.ermPP
 				outfile.WriteLine(2)
-			Case 11
+			Case eRes2DMethodID.ermGEN
 				outfile.WriteLine(11)
 				outfile.WriteLine(0)
 				outfile.WriteLine("Type of measurement (0=app. resistivity,1=resistance)")
